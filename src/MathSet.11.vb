@@ -370,6 +370,5 @@ Partial Module MathSet
     End Sub
 
     '
-    Public Const NL As String = "<cr>"
 
 End Module

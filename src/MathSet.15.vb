@@ -2,7 +2,6 @@ Partial Module MathSet
 
     ' ======= Shared variables used for questions and answers (may be useful but can cause complications)
 
-    Public Const MaxParts As Integer = 26
 
 
 #Region "Expanding"

@@ -5,7 +5,6 @@ Imports VB = Microsoft.VisualBasic
 
 Partial Module MathSet
 	
-	Public Const NL As String = "<cr>"
 	
     Sub circle1()
         Dim I As Integer

@@ -1,6 +1,5 @@
 Partial Module MathSet
 
-    Public Const NL As String = "<cr>"                    ' <cr> can now replace ¶ in the text files.
 
     ''' <summary>Changes the order of the 2 terms</summary>
     Public Sub Swap(ByRef a As Object, ByRef b As Object)

@@ -1,5 +1,4 @@
 Partial Module MathSet
-    Public Const MaxParts As Integer = 26
 
     ''' <summary>
     ''' Fills q(qq, j) and an(qq, j) for parts 1 to qsect. The value of wr selects the

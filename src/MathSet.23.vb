@@ -9,7 +9,6 @@ Partial Module MathSet
     '""""""""""""""""""
 
     'Parts Constants
-    Public Const MaxParts As Integer = 26
 
 
     Sub stat1()

@@ -7,11 +7,7 @@ Module MathSet
 #Region "Common Variables"
     'any variables that are used throughout the module are declared here
     Public wr, qq, qsect As Integer
-    Public q(,) As String
-    Public an(,) As String
 
-    Public Const NL = "<cr>"
-    Public Const MaxParts = 26
 
     Public Sub definitions()
 

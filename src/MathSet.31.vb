@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Partial Module MathSet
-    Public Const MaxParts As Integer = 26
 
 
     '------------------------------------------------------------------

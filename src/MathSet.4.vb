@@ -2,7 +2,6 @@ Option Explicit On
 
 Partial Module MathSet
 
-    Public Const NL As String = "<cr>"
 
     Public Sub fourops()
         Dim sect, pos, sel, num1, num2 As Integer

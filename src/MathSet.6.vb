@@ -3,11 +3,6 @@ Imports MATHSprint.ModNumeric
 Partial Module MathSet
 
 
-        ''' <summary>
-        ''' Highest part number the fractions generator accepts. Parts from 23 up to this value fall
-        ''' into the mixed multiply/divide branch.
-        ''' </summary>
-        Public Const MaxParts As Integer = 26
 
 
 

@@ -44,7 +44,6 @@ Partial Module MathSet
     ''' Unary sign, so it has no spaces, unlike Minus, which pads a binary operator.
     ''' </summary>
     Public Const Neg As String = "<#minus>"
-    Public Const Root As String = "<#root>"
     Public Const Deg As String = "<#degree>"
     Public Const Eq As String = " = "
     Public Const Greater As String = " <#greater> "

@@ -42,7 +42,7 @@ Module NumericExtensions
     End Function
 
     <Extension()>
-    Public Function Between(ByRef a As Double, ByVal lo As Double, ByVal hi As Double) As Boolean
+    Public Function Between(ByVal a As Double, ByVal lo As Double, ByVal hi As Double) As Boolean
         Return (a >= lo) AndAlso (a <= hi)
     End Function
 
@@ -1461,6 +1461,19 @@ Module NumericExtensions
         Return T
     End Function
     <Extension()>
+    Public Function T1(ByVal coeff As Double, ByVal base As String, ByVal indx As Integer) As String
+        Dim T As String = ""
+        If indx = 0 Then
+            If coeff < 0 Then T = "<#minus>" & Math.Abs(coeff)
+            If coeff > 0 Then T = Math.Abs(coeff)
+        Else
+            If coeff < 0 Then T = "<#minus>" & (If(coeff = -1 And base <> "", "", Math.Abs(coeff)) & base) & ix(indx)
+            If coeff > 0 Then T = ((If(coeff = 1 And base <> "", "", Math.Abs(coeff))) & base) & ix(indx)
+        End If
+        If coeff = 0 Then T = "0"
+        Return T
+    End Function
+    <Extension()>
     Public Function T1(ByVal coeff As Decimal, ByVal base As String, ByVal indx As Integer) As String
         'To be used in generating A level style mathematical conext which includes indexes.
         Dim T As String = ""
@@ -1508,6 +1521,21 @@ Module NumericExtensions
         'To be used in generating A level style mathematical conext which includes indexes.
         Dim T As String = ""
         ' Like the matching T1 overload but with a spaced operator; a zero coefficient gives "".
+        If indx = 0 Then
+            If coeff < 0 Then T = " <#minus> " & Math.Abs(coeff)
+            If coeff > 0 Then T = " <#plus> " & Math.Abs(coeff)
+        Else
+            If coeff < 0 Then T = " <#minus> " &
+                (If(coeff = -1 And base <> "", "", Math.Abs(coeff)) & base) & ix(indx)
+            If coeff > 0 Then T = " <#plus> " & (If(coeff = 1 And base <> "",
+                                                    "", Math.Abs(coeff)) & base) & ix(indx)
+        End If
+        If coeff = 0 Then T = ""
+        Return T
+    End Function
+    <Extension()>
+    Public Function T2(ByVal coeff As Double, ByVal base As String, ByVal indx As Integer) As String
+        Dim T As String = ""
         If indx = 0 Then
             If coeff < 0 Then T = " <#minus> " & Math.Abs(coeff)
             If coeff > 0 Then T = " <#plus> " & Math.Abs(coeff)
@@ -1620,6 +1648,10 @@ Module NumericExtensions
     End Function
     <Extension()>
     Public Function ix(ByVal b As Integer, ByVal a As String) As String 'removes index=0 (or 1) term
+        Return ix(CStr(b), a)
+    End Function
+    <Extension()>
+    Public Function ix(ByVal b As Double, ByVal a As String) As String 'removes index=0 (or 1) term
         Return ix(CStr(b), a)
     End Function
     <Extension()>
