@@ -67,8 +67,8 @@ Partial Module MathSet
                 ratios()
             Case "dpsf"
                 dpsf()
-            Case "bounds"
-                bounds()
+            'Case "bounds"
+                'bounds()
             Case "standardform"
                 standardform()
             Case "indices1"
@@ -77,53 +77,53 @@ Partial Module MathSet
                 wordyalgebra()
             Case "collect"
                 collect()
-            Case "expand1"
-                expand1()
+            'Case "expand1"
+                'expand1()
             Case "expand2"
                 expand2()
             Case "expand3"
                 expand3()
             Case "factor2"
                 factor2()
-            Case "completesquare"
-                completesquare()
-            Case "algfractions1"
-                algfractions1()
+            'Case "completesquare"
+                'completesquare()
+            'Case "algfractions1"
+                'algfractions1()
             Case "rearrange"
                 rearrange()
             Case "equations1"
                 equations1()
-            Case "proportion"
-                proportion()
+            'Case "proportion"
+                'proportion()
             Case "simeqn"
                 simeqn()
-            Case "quadsolve"
-                quadsolve()
+            'Case "quadsolve"
+                'quadsolve()
             Case "inequals"
                 inequals()
-            Case "regions"
-                regions()
-            Case "sequence"
-                sequence()
-            Case "functions"
-                functions()
+            'Case "regions"
+                'regions()
+            'Case "sequence"
+                'sequence()
+            'Case "functions"
+                'functions()
 
-            Case "coords"
-                coords()
-            Case "lineargraph"
-                lineargraph()
-            Case "circletangent"
-                circletangent()
+            'Case "coords"
+                'coords()
+            'Case "lineargraph"
+                'lineargraph()
+            'Case "circletangent"
+                'circletangent()
 
-            Case "plotgraph"
-                plotgraph()
-            Case "sketchgraph"
-                sketchgraph()
-            Case "transformgraph"
-                transformgraph()
+            'Case "plotgraph"
+                'plotgraph()
+            'Case "sketchgraph"
+                'sketchgraph()
+            'Case "transformgraph"
+                'transformgraph()
 
-            Case "angles"
-                angles()
+            'Case "angles"
+                'angles()
             Case "construct"
                 construct()
             Case "circle1"
@@ -135,33 +135,33 @@ Partial Module MathSet
 
             Case "convert1"
                 convert1()
-            Case "mensur"
-                mensur()
-            Case "mensur3D"
-                mensur3D()
+            'Case "mensur"
+                'mensur()
+            'Case "mensur3D"
+                'mensur3D()
             Case "vectors1"
                 vectors1()
 
             Case "transformations"
                 transformations2()
-            Case "scatter"
-                scatter()
-            Case "piechart"
-                piechart()
-            Case "cumfreq"
-                cumfreq()
-            Case "freqdensity"
-                freqdensity()
+            'Case "scatter"
+                'scatter()
+            'Case "piechart"
+                'piechart()
+            'Case "cumfreq"
+                'cumfreq()
+            'Case "freqdensity"
+                'freqdensity()
             Case "stat1"
                 stat1()
-            Case "prob1"
-                prob1()
+            'Case "prob1"
+                'prob1()
 
             'GCSE HM TOPICS
             Case "definitions"
                 definitions()
-            Case "polynomial1"
-                polynomial1()
+            'Case "polynomial1"
+                'polynomial1()
             Case "proof"
                 proof()
             Case "binomial"
@@ -182,35 +182,35 @@ Partial Module MathSet
             Case "complex"
                 complex()
 
-            Case "vectorA"
-                vectorA()
+            'Case "vectorA"
+                'vectorA()
 
             'ST S1 questions
             Case "ST_definitions"
                 ST_definitions()
-            Case "ST_binomial"
-                ST_binomial()
-            Case "ST_locspread"
-                ST_locspread()
+            'Case "ST_binomial"
+                'ST_binomial()
+            'Case "ST_locspread"
+                'ST_locspread()
             Case "ST_correlation"
                 ST_correlation()
             Case "ST_venn"
                 ST_venn()
-            Case "ST_normal"
-                ST_normal()
+            'Case "ST_normal"
+                'ST_normal()
 
             'ST D1 questions
             Case "d1network"
                 d1network()
             Case "d1packing"
                 d1packing()
-            Case "d1sorting"
-                d1sorting()
+            'Case "d1sorting"
+                'd1sorting()
 
             Case "d1order"
                 d1order()
-            Case "d1LP"
-                d1LP()
+            'Case "d1LP"
+                'd1LP()
 
             Case "d1simplex"
                 d1simplex()

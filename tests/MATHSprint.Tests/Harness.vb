@@ -1,0 +1,20 @@
+''' <summary>
+''' Runs the generators as a print does: seeded, with the pools rebuilt, one question at a time.
+''' </summary>
+Friend Module Harness
+    ''' <summary>Seeds RandomClass and rebuilds the pools.</summary>
+    Sub Reset(Optional ByVal seed As Integer = 1)
+        RandomClass = New Random(seed)
+        resetvars()
+    End Sub
+
+    ''' <summary>Sets a pool to the given entries, drawn in this order on the first pass.</summary>
+    Sub Pool(ByVal key As String, ParamArray entries() As String)
+        Dict(key) = New Ditems With {.pointer = 0, .ubound = entries.GetUpperBound(0), .entry = entries}
+    End Sub
+
+    ''' <summary>Generates question 1 of the given topic code with the given number of parts.</summary>
+    Sub Gen(ByVal code As String, Optional ByVal parts As Integer = 1)
+        qgen(code, 1, parts)
+    End Sub
+End Module
