@@ -25,16 +25,9 @@ Public Class DictTests
         "ST_venn 1-4,6-9,11-14,16-19,21-23,26-28,31-33,36-38,41-43,51-53,56-58,61-63,71-74,76-77,101-104,106-109,121,126,131,136,141,151,156,161,171-174,176-177",
         "d1network 11-13,21,31-32,41-44", "d1packing 1,3,5", "d1order 1,3", "d1simplex 11-12"}
 
-    ''' <summary>Start-up state the generators read: seed, pools, text widths, separators.</summary>
-    Private Shared Sub Start(ByVal seed As Integer)
-        Reset(seed)
-        classpdf = New DoPDF : optFontsize = 12 : MarginLeft = 15 : MarginRight = 15
-        DecimalSeparator = "." : ListSeparator = ","
-    End Sub
-
     <Fact>
     Public Sub ResourcesLoadIntoDict()
-        Start(1)
+        Reset(1)
         Assert.Equal(3, Dict("Proof6").entry.Length) ' a text list continued over lines
         Assert.Contains("£", Dict("ProofToolkit3").entry(1))
         Assert.Equal(" <#less> / <#greater> ", Dict("randominequal").entry(0))
@@ -51,7 +44,7 @@ Public Class DictTests
                 For c = CInt(ends(0)) To CInt(ends(ends.Length - 1))
                     Dim code = topic & "." & c
                     Try
-                        Start(c)
+                        Reset(c)
                         Gen(code, parts)
                         For p = 1 To parts
                             If q(1, p) = "" Or an(1, p) = "" Then failed.Add(code & " part " & p & " empty") : Exit For
@@ -67,7 +60,7 @@ Public Class DictTests
 
     <Fact>
     Public Sub PoolsGiveEachEntryOncePerPassAndStayInRange()
-        Start(3)
+        Reset(3)
         For pass = 1 To 3
             Dim drawn = Enumerable.Range(1, 30).Select(Function(i) CInt(GD1("ran1-30"))).OrderBy(Function(v) v)
             Assert.Equal(Enumerable.Range(1, 30), drawn)

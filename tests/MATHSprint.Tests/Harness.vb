@@ -2,10 +2,12 @@
 ''' Runs the generators as a print does: seeded, with the pools rebuilt, one question at a time.
 ''' </summary>
 Friend Module Harness
-    ''' <summary>Seeds RandomClass and rebuilds the pools.</summary>
+    ''' <summary>Seeds RandomClass and rebuilds the pools; sets what text widths and numbers read.</summary>
     Sub Reset(Optional ByVal seed As Integer = 1)
         RandomClass = New Random(seed)
         resetvars()
+        classpdf = New DoPDF : optFontsize = 12 : MarginLeft = 15 : MarginRight = 15
+        DecimalSeparator = "." : ListSeparator = ","
     End Sub
 
     ''' <summary>Sets a pool to the given entries, drawn in this order on the first pass.</summary>

@@ -15,7 +15,7 @@ Public Class SupportTypeTests
         Assert.Contains("A = (3, <#minus>4)", q(1, 1))
         Assert.Equal(ModNumeric.printVector2("0", "0"), an(1, 1))
         Gen("vectors1.6")
-        Assert.EndsWith(" = 5", an(1, 1))
+        Assert.Equal("<root>25<\root> = 5.00", an(1, 1))
     End Sub
 
     <Fact>
