@@ -144,4 +144,44 @@ Public Class DoPDF
         End Function
     End Class
 
+    Private path As PdfSharp.Drawing.XGraphicsPath ' the figures built up until PathPaint
+
+    ''' <summary>Starts a new figure of the path at (x, y).</summary>
+    Public Sub PathMoveTo(ByVal x As Double, ByVal y As Double)
+        If path Is Nothing Then path = New PdfSharp.Drawing.XGraphicsPath
+        path.StartFigure()
+        MoveTo(x, y)
+    End Sub
+
+    ''' <summary>Adds a line from the current point to (x, y).</summary>
+    Public Sub PathLineTo(ByVal x As Double, ByVal y As Double)
+        path.AddLine(penX, penY, x * PtPerCm, y * PtPerCm)
+        MoveTo(x, y)
+    End Sub
+
+    ''' <summary>
+    ''' Adds an arc of the ellipse centred at (x, y) with radii rx and ry, from angle start through
+    ''' sweep (degrees, clockwise on the page), joined to the current point by a line.
+    ''' </summary>
+    Public Sub PathArc(ByVal x As Double, ByVal y As Double, ByVal rx As Double, ByVal ry As Double, ByVal start As Double, ByVal sweep As Double)
+        path.AddArc((x - rx) * PtPerCm, (y - ry) * PtPerCm, 2 * rx * PtPerCm, 2 * ry * PtPerCm, start, sweep)
+        MoveTo(x + rx * Math.Cos((start + sweep) * Math.PI / 180), y + ry * Math.Sin((start + sweep) * Math.PI / 180))
+    End Sub
+
+    ''' <summary>Closes the current figure with a line to its start.</summary>
+    Public Sub PathClose()
+        path.CloseFigure()
+    End Sub
+
+    ''' <summary>Draws the path and empties it: style "S" strokes, "F" fills and "B" does both, as in Rectangle.</summary>
+    Public Sub PathPaint(Optional ByVal style As String = "S")
+        If path IsNot Nothing Then gfx.DrawPath(If(style = "F", Nothing, pen), If(style = "S", Nothing, brush), path)
+        path = Nothing
+    End Sub
+
+    ''' <summary>Dashes lines with dashes and gaps of the given lengths in centimetres; 0, 0 draws solid lines.</summary>
+    Public Sub SetDash(ByVal dash As Double, ByVal gap As Double)
+        If dash + gap = 0 Then pen.DashStyle = PdfSharp.Drawing.XDashStyle.Solid Else pen.DashPattern = {dash * PtPerCm / pen.Width, gap * PtPerCm / pen.Width}
+    End Sub
+
 End Class
