@@ -67,8 +67,8 @@ Partial Module MathSet
                 ratios()
             Case "dpsf"
                 dpsf()
-            'Case "bounds"
-                'bounds()
+            Case "bounds"
+                bounds()
             Case "standardform"
                 standardform()
             Case "indices1"
@@ -77,8 +77,8 @@ Partial Module MathSet
                 wordyalgebra()
             Case "collect"
                 collect()
-            'Case "expand1"
-                'expand1()
+            Case "expand1"
+                expand1()
             Case "expand2"
                 expand2()
             Case "expand3"
@@ -93,8 +93,8 @@ Partial Module MathSet
                 rearrange()
             Case "equations1"
                 equations1()
-            'Case "proportion"
-                'proportion()
+            Case "proportion"
+                proportion()
             Case "simeqn"
                 simeqn()
             'Case "quadsolve"
@@ -103,10 +103,10 @@ Partial Module MathSet
                 inequals()
             'Case "regions"
                 'regions()
-            'Case "sequence"
-                'sequence()
-            'Case "functions"
-                'functions()
+            Case "sequence"
+                sequence()
+            Case "functions"
+                functions()
 
             'Case "coords"
                 'coords()
