@@ -1,0 +1,98 @@
+' The generators share module state (Dict, q, an), so test classes must not run in parallel.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The generators bounds, expand1, proportion, sequence and functions through qgen; the rule
+''' tests set the pools that each answer is computed from.
+''' </summary>
+Public Class GenNumberAlgebraTests
+    Public Sub New()
+        Reset()
+    End Sub
+
+    <Fact>
+    Public Sub EveryCodeGivesQuestionAndAnswer()
+        For seed = 1 To 5
+            Reset(seed)
+            For Each t In {"bounds.1/2/3/11/12/21/22/23/24/25", "expand1.1/2/3/4/5/11/12/13", "proportion.1/2/3/4/11/12/13/21", "sequence.1/2/3/4/11/21", "functions.1/2/11/12/13/21"}
+                Gen(t, t.Split("/"c).Length)
+                Assert.Equal(t.Split("/"c).Length, NumParts(1))
+                For i = 1 To NumParts(1)
+                    Assert.NotEqual("", q(1, i))
+                    Assert.NotEqual("", an(1, i))
+                Next
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub BoundsErrorIntervalAndQuotient()
+        Pool("2digit", "47")
+        Pool("ran1-3:bounds", "2")
+        Pool("ran1-3", "2")
+        Pool("tx", "x")
+        Gen("bounds.11")
+        Assert.Equal("<x> = 0.47, correct to 2 decimal places", q(1, 1))
+        Assert.Equal("0.465 <#lessequal> <x> <#less> 0.475", an(1, 1))
+        Pool("2digit", "91", "67")
+        Gen("bounds.24")
+        Assert.Equal("lower bound 90.5 <#divide> 67.5 = 1.341, upper bound 91.5 <#divide> 66.5 = 1.376", an(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub Expand1SubtractsSecondBracket()
+        Pool("tx", "x")
+        Pool("ran2-10", "3", "2")
+        Pool("+-ran1-10", "4", "5")
+        Gen("expand1.12")
+        Assert.Equal("3(<x> <#plus> 4) <#minus> 2(<x> <#plus> 5)", q(1, 1))
+        Assert.Equal("3<x> <#plus> 12 <#minus> 2<x> <#minus> 10 = <x> <#plus> 2", an(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub ProportionInverseCubeAndCubeRoot()
+        Pool("pairdiff1-10", "6/8")
+        Pool("ran2-10", "9")
+        Gen("proportion.13")
+        Assert.Equal("<y> = <F(>1944<F\><x><^>3<\^><F)>, so <y> = 3<f(>51<f\>64<f)>", an(1, 1))
+        Pool("pairdiff1-10", "2/5")
+        Pool("ran2-3", "3")
+        Pool("ran2-10", "3")
+        Gen("proportion.21")
+        Assert.Contains("When <x> = 2, <y> = 24. Find <x> when <y> = 375.", q(1, 1))
+        Assert.EndsWith("<x> = <bs>3<root>125<\root> = 5", an(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub SequenceNthTermAndNotATerm()
+        Pool("+-ran1-10", "-6", "2")
+        Gen("sequence.3")
+        Assert.Equal("2<n> <#minus> 8", an(1, 1))
+        Pool("ran2-10", "10")
+        Pool("+-0ran1-10", "-6")
+        Pool("ran5-30", "10")
+        Pool("50-50", "0")
+        Pool("ran1-9", "4")
+        Gen("sequence.4")
+        Assert.StartsWith("Is 98 a term", q(1, 1))
+        Assert.EndsWith("<n> = 10<f(>2<f\>5<f)>, not a whole number, so no", an(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub FunctionsMachineValueAndComposite()
+        Pool("+-pair2-10", "3/-2")
+        Pool("ran1-8:fnmachine", "4")
+        Pool("ran1-10", "5")
+        Gen("functions.2")
+        Assert.Equal("output 13: <#times> 3, then <#minus> 2", q(1, 1))
+        Assert.Equal("undo the steps: <#plus> 2, then <#divide> 3; input 5", an(1, 1))
+        Pool("ran1-8:fneval", "1")
+        Pool("+-0ran1-10", "4")
+        Gen("functions.11")
+        Assert.Equal("f(4) = 10", an(1, 1))
+        Pool("ran2-3", "2")
+        Pool("+-ran1-5", "-3")
+        Gen("functions.13")
+        Assert.Equal("fg(<#minus>3) = f(9) = 25; gf(<#minus>3) = g(<#minus>11) = 121", an(1, 1))
+    End Sub
+End Class
