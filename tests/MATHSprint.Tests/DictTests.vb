@@ -1,6 +1,3 @@
-' The generators share module state (Dict, q, an, RandomClass), so test classes must not run at once.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The value pools of My.Resources as resetvars loads them and the generators draw on them.
 ''' </summary>

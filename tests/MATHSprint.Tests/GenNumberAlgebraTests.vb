@@ -1,6 +1,3 @@
-' The generators share module state (Dict, q, an), so test classes must not run in parallel.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The generators bounds, expand1, proportion, sequence and functions through qgen; the rule
 ''' tests set the pools that each answer is computed from.

@@ -1,3 +1,6 @@
+' The generators share module state (Dict, q, an, RandomClass), so test classes must not run at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs the generators as a print does: seeded, with the pools rebuilt, one question at a time.
 ''' </summary>
