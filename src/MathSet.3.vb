@@ -108,19 +108,19 @@ Partial Module MathSet
             'Case "functions"
                 'functions()
 
-            'Case "coords"
-                'coords()
-            'Case "lineargraph"
-                'lineargraph()
-            'Case "circletangent"
-                'circletangent()
+            Case "coords"
+                coords()
+            Case "lineargraph"
+                lineargraph()
+            Case "circletangent"
+                circletangent()
 
-            'Case "plotgraph"
-                'plotgraph()
-            'Case "sketchgraph"
-                'sketchgraph()
-            'Case "transformgraph"
-                'transformgraph()
+            Case "plotgraph"
+                plotgraph()
+            Case "sketchgraph"
+                sketchgraph()
+            Case "transformgraph"
+                transformgraph()
 
             'Case "angles"
                 'angles()
