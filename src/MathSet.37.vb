@@ -640,7 +640,7 @@ Partial Module MathSet
     End Sub
 
     ''' <summary>
-    ''' Path of fn from xa to xb in 60 steps. The pen lifts where the curve leaves the grid box, so
+    ''' Path of fn from xa to xb in 60 steps. Each run inside the grid box is stroked on its own, so
     ''' asymptotes and steep ends are cut at the edge.
     ''' </summary>
     Private Function PlotFn(ByRef gm As GridMetric, ByVal fn As System.Func(Of Double, Double), ByVal xa As Double, ByVal xb As Double) As String
@@ -654,11 +654,12 @@ Partial Module MathSet
             If y >= gm.ymin And y <= gm.ymax Then
                 s &= If(pen, DoLineTo(gm, x, y), DoMoveTo(gm, x, y))
                 pen = True
-            Else
+            ElseIf pen Then
+                s &= grStroke()
                 pen = False
             End If
         Next
-        Return s & grStroke() & "W`0.01`"
+        Return s & If(pen, grStroke(), "") & "W`0.01`"
     End Function
 
     ''' <summary>Widens ylo..yhi (which must start set) to the values fn takes from xa to xb.</summary>
