@@ -144,12 +144,20 @@ Public Class DoPDF
         End Function
     End Class
 
-    Private path As PdfSharp.Drawing.XGraphicsPath ' the figures built up until PathPaint
+    ''' <summary>
+    ''' The figures built up until PathPaint, one path each: PDFsharp joins the open figures of one
+    ''' path into a single line.
+    ''' </summary>
+    Private figures As New List(Of PdfSharp.Drawing.XGraphicsPath)
+    Private ReadOnly Property path As PdfSharp.Drawing.XGraphicsPath
+        Get
+            Return figures(figures.Count - 1)
+        End Get
+    End Property
 
     ''' <summary>Starts a new figure of the path at (x, y).</summary>
     Public Sub PathMoveTo(ByVal x As Double, ByVal y As Double)
-        If path Is Nothing Then path = New PdfSharp.Drawing.XGraphicsPath
-        path.StartFigure()
+        figures.Add(New PdfSharp.Drawing.XGraphicsPath)
         MoveTo(x, y)
     End Sub
 
@@ -175,8 +183,10 @@ Public Class DoPDF
 
     ''' <summary>Draws the path and empties it: style "S" strokes, "F" fills and "B" does both, as in Rectangle.</summary>
     Public Sub PathPaint(Optional ByVal style As String = "S")
-        If path IsNot Nothing Then gfx.DrawPath(If(style = "F", Nothing, pen), If(style = "S", Nothing, brush), path)
-        path = Nothing
+        For Each p In figures
+            gfx.DrawPath(If(style = "F", Nothing, pen), If(style = "S", Nothing, brush), p)
+        Next
+        figures.Clear()
     End Sub
 
     ''' <summary>Dashes lines with dashes and gaps of the given lengths in centimetres; 0, 0 draws solid lines.</summary>

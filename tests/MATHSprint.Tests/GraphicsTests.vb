@@ -22,12 +22,12 @@ Public Class GraphicsTests
 
     <Fact>
     Public Sub EachCommandFamilyPaintsItsPath()
-        Dim o = Ops(1, 1, "<gg:0,0,4,2,-1>W`0.02`H`-128`D`0.05`0.15`M`0`0`L`4`0`L`4`2`S`D`0`0`C`1`1`0.9`S`E`2`1`1.8`0.9`S`" &
+        Dim o = Ops(1, 1, "<gg:0,0,4,2,-1>W`0.02`H`-128`D`0.05`0.15`M`0`0`L`4`0`M`4`2`L`0`2`S`D`0`0`C`1`1`0.9`S`E`2`1`1.8`0.9`S`" &
                     "Hf`-192``A`1.55`1`0.9`60`300`a`2.45`1`0.9`240`120`F`R`0`0`1`-0.5`FS`P`0`0`1`0`1`1`F`T`2`1`<x><\gg>")
-        Assert.Equal({"S", "S", "S", "f*", "B*", "f*"}, o.Select(Function(s) s.Split(" "c)(0)).Where(Function(s) {"S", "f*", "B*"}.Contains(s)))
-        Assert.Equal(6, Count(o, "m")) ' M, C, E, A, R, P each start a figure; a joins onto A's
+        Assert.Equal({"S", "S", "S", "S", "f*", "B*", "f*"}, o.Select(Function(s) s.Split(" "c)(0)).Where(Function(s) {"S", "f*", "B*"}.Contains(s)))
+        Assert.Equal(7, Count(o, "m")) ' two Ms, C, E, A, R, P each start a figure; a joins onto A's
         Assert.Equal(4, Count(o, "h")) ' circle, ellipse, rectangle and polygon are closed
-        Assert.Equal(2, Count(o, "d")) ' dashed, then solid again
+        Assert.Equal(3, Count(o, "d")) ' dashed for each of the two figures, then solid again
         Assert.True(Count(o, "RG") > 0 AndAlso Count(o, "rg") > 0 AndAlso Count(o, "Tj") > 0)
     End Sub
 
