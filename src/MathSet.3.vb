@@ -85,10 +85,10 @@ Partial Module MathSet
                 expand3()
             Case "factor2"
                 factor2()
-            'Case "completesquare"
-                'completesquare()
-            'Case "algfractions1"
-                'algfractions1()
+            Case "completesquare"
+                completesquare()
+            Case "algfractions1"
+                algfractions1()
             Case "rearrange"
                 rearrange()
             Case "equations1"
@@ -97,12 +97,12 @@ Partial Module MathSet
                 'proportion()
             Case "simeqn"
                 simeqn()
-            'Case "quadsolve"
-                'quadsolve()
+            Case "quadsolve"
+                quadsolve()
             Case "inequals"
                 inequals()
-            'Case "regions"
-                'regions()
+            Case "regions"
+                regions()
             'Case "sequence"
                 'sequence()
             'Case "functions"
@@ -160,8 +160,8 @@ Partial Module MathSet
             'GCSE HM TOPICS
             Case "definitions"
                 definitions()
-            'Case "polynomial1"
-                'polynomial1()
+            Case "polynomial1"
+                polynomial1()
             Case "proof"
                 proof()
             Case "binomial"
