@@ -25,11 +25,11 @@ Partial Module MathSet
                 If wr = 1 Then
                     q(qq, 0) = "Write in the form (<x> <#plus> <p>)<2> <#plus> <q>:"
                     q(qq, i) = qd & AnsSpace(mpAnswerOptions.mp4lineMedium)
-                    an(qq, i) = qd & " = " & work & If(work <> sq, " = " & sq, "")
+                    an(qq, i) = qd & " = " & work & " = " & sq
                 Else
                     q(qq, 0) = "Complete the square to find the turning point of each curve:"
                     q(qq, i) = "<y> = " & qd & AnsSpace(mpAnswerOptions.mp4lineLong, False)
-                    an(qq, i) = "<y> = " & work & If(work <> sq, " = " & sq, "") & "<cr>Turning point " & Coords2(f(-p), f(k))
+                    an(qq, i) = "<y> = " & work & " = " & sq & "<cr>Turning point " & Coords2(f(-p), f(k))
                 End If
             End If
 
@@ -61,7 +61,7 @@ Partial Module MathSet
                 work = LCoeff(a) & "(<x>" & T2(p) & ")<2>" & T2(-a * p * p) & T2(c)
                 If a <> 1 Then work = LCoeff(a) & "(" & ExpQuad("<x>", 1, 2 * p, 0) & ")" & T2(c) & " = " _
                     & LCoeff(a) & "[(<x>" & T2(p) & ")<2>" & T2(-p * p) & "]" & T2(c) & " = " & work
-                If k <> 0 Or c <> 0 Then work &= " = " & sq
+                work &= " = " & sq
                 If wr = 3 Then
                     q(qq, 0) = "Write in the form <a>(<x> <#plus> <p>)<2> <#plus> <q>:"
                     q(qq, i) = qd & AnsSpace(mpAnswerOptions.mp4lineLong)
