@@ -188,29 +188,29 @@ Partial Module MathSet
             'ST S1 questions
             Case "ST_definitions"
                 ST_definitions()
-            'Case "ST_binomial"
-                'ST_binomial()
-            'Case "ST_locspread"
-                'ST_locspread()
+            Case "ST_binomial"
+                ST_binomial()
+            Case "ST_locspread"
+                ST_locspread()
             Case "ST_correlation"
                 ST_correlation()
             Case "ST_venn"
                 ST_venn()
-            'Case "ST_normal"
-                'ST_normal()
+            Case "ST_normal"
+                ST_normal()
 
             'ST D1 questions
             Case "d1network"
                 d1network()
             Case "d1packing"
                 d1packing()
-            'Case "d1sorting"
-                'd1sorting()
+            Case "d1sorting"
+                d1sorting()
 
             Case "d1order"
                 d1order()
-            'Case "d1LP"
-                'd1LP()
+            Case "d1LP"
+                d1LP()
 
             Case "d1simplex"
                 d1simplex()
