@@ -144,18 +144,18 @@ Partial Module MathSet
 
             Case "transformations"
                 transformations2()
-            'Case "scatter"
-                'scatter()
-            'Case "piechart"
-                'piechart()
-            'Case "cumfreq"
-                'cumfreq()
-            'Case "freqdensity"
-                'freqdensity()
+            Case "scatter"
+                scatter()
+            Case "piechart"
+                piechart()
+            Case "cumfreq"
+                cumfreq()
+            Case "freqdensity"
+                freqdensity()
             Case "stat1"
                 stat1()
-            'Case "prob1"
-                'prob1()
+            Case "prob1"
+                prob1()
 
             'GCSE HM TOPICS
             Case "definitions"
