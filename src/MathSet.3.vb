@@ -122,8 +122,8 @@ Partial Module MathSet
             'Case "transformgraph"
                 'transformgraph()
 
-            'Case "angles"
-                'angles()
+            Case "angles"
+                angles()
             Case "construct"
                 construct()
             Case "circle1"
@@ -135,10 +135,10 @@ Partial Module MathSet
 
             Case "convert1"
                 convert1()
-            'Case "mensur"
-                'mensur()
-            'Case "mensur3D"
-                'mensur3D()
+            Case "mensur"
+                mensur()
+            Case "mensur3D"
+                mensur3D()
             Case "vectors1"
                 vectors1()
 
@@ -182,8 +182,8 @@ Partial Module MathSet
             Case "complex"
                 complex()
 
-            'Case "vectorA"
-                'vectorA()
+            Case "vectorA"
+                vectorA()
 
             'ST S1 questions
             Case "ST_definitions"
