@@ -24,7 +24,7 @@ Partial Module MathSet
         q(qq, 0) = "Work out the following (the diagrams are not drawn accurately):"
         For n = 1 To qsect
             GetQ(n)
-            Prop = "" : Ans = "" : P = ""
+            Ans = "" : P = ""
             gt.boxwidth = 5 : gt.boxheight = 5
             gt.xmin = -1.3 : gt.xmax = 1.3 : gt.ymin = -1.3 : gt.ymax = 1.3
             gi = DoBlankGrid(gt)
