@@ -1,6 +1,3 @@
-' The generators share module state (Dict, q, an, RandomClass), so test classes must not run at once.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The value pools of My.Resources as resetvars loads them and the generators draw on them.
 ''' </summary>
@@ -21,7 +18,7 @@ Public Class DictTests
         "binomial 1-8,11-16,21-25", "differ1 1-4,11-12,21-24,31-32,41-42,61-66", "chainrule 1-2,6-9,21-22,31-33",
         "integrate1 1-7,11-15,17,21-27,31-35,37,41-47,51-57,61-65,67,71-75,77",
         "logexp1 1-2,6-10,16-17,21-27,31-34,36-39,41-44,46-49,51-52,61-63", "matrices 1-10,21-22,31-42",
-        "complex 1-12,21-23,26-27", "ST_definitions 1-8", "ST_correlation 1-3,52-57",
+        "complex 1-12,21-23,26-27", "ST_definitions 1-8", "ST_correlation 1-3,11-13,21-23,31-33,52-57",
         "ST_venn 1-4,6-9,11-14,16-19,21-23,26-28,31-33,36-38,41-43,51-53,56-58,61-63,71-74,76-77,101-104,106-109,121,126,131,136,141,151,156,161,171-174,176-177",
         "d1network 11-13,21,31-32,41-44", "d1packing 1,3,5", "d1order 1,3", "d1simplex 11-12"}
 
