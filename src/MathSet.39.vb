@@ -515,14 +515,12 @@ Partial Module MathSet
             End If
 
             If solid = 4 Then
-                ' Radius r, height h and slant height c from a Pythagorean triple, so all are whole;
-                ' one leg of a triple is a multiple of 3, so r²h/3 is whole too.
+                ' Radius r, height h and slant height c from a Pythagorean triple (shorter leg first),
+                ' so all are whole; one leg of a triple is a multiple of 3, so r²h/3 is whole too.
                 Do
                     tt = GD("pythagtriples")
                 Loop Until CInt(tt(2)) <= 25
-                r = tt(0) : h = tt(1) : c = tt(2)
-                If Flip0101() Then Swap(r, h)
-                ey = 0.3 * Math.Min(r, h)
+                r = tt(0) : h = tt(1) : c = tt(2) : ey = 0.3 * r
                 ShapeBox(gt, 2 * r, h + 2 * ey) : gi = DoBlankGrid(gt) : sc = gi.xscl
                 P = DoEllipse(gt, r, ey, r, ey) & DoLineOnly(gt, 0, ey, r, ey + h) & grLineText(r * sc, ey * sc, 2 * r * sc, ey * sc, r & " " & u)
                 Prop = "Find the " & s & " of the cone."
@@ -581,8 +579,7 @@ Partial Module MathSet
                 P = DoEllipse(gt, 2 * r, ey, 2 * r, ey) & DoEllipse(gt, 2 * r, ey + h, r, ey / 2)
                 P &= DoLineOnly(gt, 0, ey, r, ey + h) & DoLineOnly(gt, 4 * r, ey, 3 * r, ey + h)
                 P &= grLineText(2 * r * sc, ey * sc, 4 * r * sc, ey * sc, 2 * r & " " & u) & grLineText(2 * r * sc, (ey + h) * sc, 3 * r * sc, (ey + h) * sc, r & " " & u)
-                P &= grDotted & DoMoveTo(gt, r, ey + h) & DoLineTo(gt, 2 * r, ey + 2 * h) & DoLineTo(gt, 3 * r, ey + h) & grStroke
-                P &= grLineText(2 * r * sc, ey * sc, 2 * r * sc, (ey + h) * sc, h & " " & u) & grSolid
+                P &= grDotted & DoMoveTo(gt, r, ey + h) & DoLineTo(gt, 2 * r, ey + 2 * h) & DoLineTo(gt, 3 * r, ey + h) & grStroke & grSolid
                 Prop = "The frustum is what is left when a cone of radius " & r & " " & u & " and height " & h & " " & u & " is cut off the top of a cone of radius " & 2 * r & " " & u & " and height " & 2 * h & " " & u & ". Find its volume."
                 v = 7 * r * r * h / 3
                 Ans = fract(1, 3) & Times & "π" & Times & 2 * r & "<2>" & Times & 2 * h & Minus & fract(1, 3) & Times & "π" & Times & r & "<2>" & Times & h & Eq & (v * Math.PI).ToSF(-3, u & "<3>")
