@@ -122,8 +122,8 @@ Public Module ModPrint
                     ' Runs of underscores are answer spaces, a little taller than the text.
                     For Each r As String In System.Text.RegularExpressions.Regex.Split(s, "(__+)")
                         If r.StartsWith("__") Then
-                            line.Add(New Box With {.Em = em, .W = classpdf.QLen(r, font, sz), .A = 1.3 * em, .D = 0.7 * em})
-                            line(line.Count - 1).Ops.Add(New Op With {.K = "B"c, .Y = -1.3 * em, .X2 = line(line.Count - 1).W, .Y2 = 2 * em})
+                            line.Add(New Box With {.Em = em, .W = classpdf.QLen(r, font, sz), .A = 1.6 * em, .D = 0.4 * em})
+                            line(line.Count - 1).Ops.Add(New Op With {.K = "B"c, .Y = -1.6 * em, .X2 = line(line.Count - 1).W, .Y2 = 2 * em})
                         ElseIf r <> "" Then
                             line.Add(Txt(r, font, sz))
                         End If

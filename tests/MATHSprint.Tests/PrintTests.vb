@@ -1,0 +1,33 @@
+''' <summary>
+''' The print: a sheet generated and laid out into a PDF, and the layout rules of the markup.
+''' </summary>
+Public Class PrintTests
+    <Fact>
+    Public Sub PrintHoldsQuestionsAndAnswers()
+        UserPath = IO.Path.GetTempPath() : UserName = "printtest"
+        optFontname = 0 : optFontsize = 12 : optWorkingSpace = 1 : optStyle = 2
+        MarginTop = 15 : MarginBottom = 15 : MarginLeft = 15 : MarginRight = 15
+        Dim f As New FrontEnd
+        f.lvwSheet.Items.Add("1").SubItems.Add("3")
+        f.lvwSheet.Items(0).Tag = "tables.7"
+        f.txtTitle.Text = "Sevens"
+        optShowQuestions = True : optShowAnswers = True
+        Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & f.PrintPDF() & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim text = p.StandardOutput.ReadToEnd()
+        For j = 1 To 3
+            For Each n As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(q(1, j) & " " & an(1, j), "\d+")
+                Assert.Contains(n.Value, text)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MarkupLayoutRules()
+        classpdf = New DoPDF : optFontname = 0
+        ' A fraction is as wide as its wider part, not the sum of both.
+        Assert.InRange(MarkupSize("<F(>1<F\>12345<F)>", 12).Width - MarkupSize("12345", 12).Width, 0, 0.1)
+        ' An exponent's baseline is above its base's (y grows downwards).
+        Dim b = ModPrint.Layout("<x><2>", 12)
+        Assert.True(b.Ops(1).Y < b.Ops(0).Y)
+    End Sub
+End Class
