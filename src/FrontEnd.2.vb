@@ -54,7 +54,7 @@ Partial Friend Class FrontEnd
         End If
     End Sub
 
-    Public Sub mnuOpen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) ' allow a previously saved database to be shown again
+    Public Sub mnuOpen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOpen.Click ' allow a previously saved database to be shown again
         ' The count is taken before the dialog opens, and those rows are removed after the
         ' header loads.
         NumQ = lvwSheet.Items.Count 'number of questions already in list
@@ -245,7 +245,7 @@ Partial Friend Class FrontEnd
     End Sub
 
 
-    Public Sub mnuPrintA_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) ' print answers only
+    Public Sub mnuPrintA_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuPrintA.Click ' print answers only
         ' An empty SchoolName marks the demonstration version.
         If SchoolName = "" Then
             MsgBox("Cannot print answers in the demonstration version.", MsgBoxStyle.Information, "Alert")
@@ -257,23 +257,23 @@ Partial Friend Class FrontEnd
         End If
     End Sub
 
-    Public Sub mnuPrintQ_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) 'print questions
+    Public Sub mnuPrintQ_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuPrintQ.Click 'print questions
         optShowQuestions = True
         optShowAnswers = False
         mnuPrint_Click()
     End Sub
 
-    Public Sub mnuPrintQA_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuPrintQA_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuPrintQA.Click
         optShowQuestions = True
         optShowAnswers = True
         mnuPrint_Click()
     End Sub
 
-    Public Sub mnuRegisterMP_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuRegisterMP_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuRegisterMP.Click
     End Sub
 
 
-    Public Sub mnuSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) 'saves the current paper
+    Public Sub mnuSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuSave.Click 'saves the current paper
         ' Without a remembered file name the user is asked for one.
         If SavefilenameFlag = False Then
             DoSave(True)
@@ -283,11 +283,11 @@ Partial Friend Class FrontEnd
     End Sub
 
 
-    Public Sub mnuSaveAs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuSaveAs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuSaveAs.Click
         DoSave(True)
     End Sub
 
-    Private Sub MainMenu1_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
+    Private Sub MainMenu1_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles MainMenu1.ItemClicked
         ' Only the item tagged "BUY" opens the purchase page.
         If e.ClickedItem.Tag = "BUY" Then
             System.Diagnostics.Process.Start(MathSet.MPWebBuy)

@@ -39,7 +39,7 @@ Partial Friend Class FrontEnd
     ''' Closing the window goes through the exit handler, so the save prompt appears here too and
     ''' the process ends there.
     ''' </summary>
-    Private Sub FrontEnd_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub FrontEnd_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
 
         mnuExit_Click(mnuExit, New System.EventArgs)
 
@@ -47,7 +47,7 @@ Partial Friend Class FrontEnd
 
 #Region "Menu Events"
 
-    Public Sub mnuAboutMP_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuAboutMP_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAboutMP.Click
 
         frmAbout.Show()
         ' Centres the about box over the main form, e.g. a form 800 wide with a box 400 wide puts
@@ -63,7 +63,7 @@ Partial Friend Class FrontEnd
         
     End Sub
 
-    Public Sub mnuExit_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuExit_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuExit.Click
 
         ' Asks only when there are unsaved changes, a school name is set and the sheet has at
         ' least one question; after the prompt, End stops the program at once.
@@ -77,7 +77,7 @@ Partial Friend Class FrontEnd
 
     End Sub
 
-    Public Sub mnuEditOptions_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuEditOptions_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuEditOptions.Click
 
         Options.Show()
         ' Opens the Options window 8 right and 180 down from the main form's top-left corner.
@@ -143,14 +143,14 @@ Partial Friend Class FrontEnd
 
     End Sub
 
-    Public Sub mnuCollapse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuCollapse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuCollapse.Click
 
         RecurseNodesRegular(tvwMenu.Nodes)
         tvwMenu.CollapseAll()
 
     End Sub
 
-    Public Sub mnuExpand_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuExpand_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuExpand.Click
 
         RecurseNodesRegular(tvwMenu.Nodes)
         tvwMenu.ExpandAll()
@@ -205,7 +205,7 @@ Partial Friend Class FrontEnd
 
     End Sub
 
-    Public Sub mnuFindTopic_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuFindTopic_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFindTopic.Click
 
         Dim t As String = InputBox("Enter word to find:", "Find")
         If t = "" Then Exit Sub
@@ -217,7 +217,7 @@ Partial Friend Class FrontEnd
 
     End Sub
 
-    Public Sub mnuMPHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuMPHelp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuMPHelp.Click
 
         Dim helpfile As String
         helpfile = AppPath & "\" & AppName & " instructions.pdf"
@@ -232,7 +232,7 @@ Partial Friend Class FrontEnd
 
 #End Region
 
-    Public Sub mnuNew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub mnuNew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuNew.Click
 
         NumQ = lvwSheet.Items.Count
         If NumQ > 0 And DirtyFlag Then
