@@ -126,10 +126,10 @@ Public Class XFraction
             If v.n = 1 Then
                 surdstr = root(m, CInt(v.d))
             Else
-                surdstr = "(" + root(m, CInt(v.d)) + ")" + ix(v.n)
+                surdstr = "(" + root(m, CInt(v.d)) + ")" + NumericExtensions.ix(v.n)
             End If
         Else
-            surdstr = m + ix(v.n)
+            surdstr = m + NumericExtensions.ix(v.n)
         End If
         Return surdstr
     End Function
