@@ -307,6 +307,52 @@ Partial Friend Class FrontEnd
         'save the diagram seed for next time
         optSeed = Int(Val(nudSeed.Value))
 
+        ' Save As, and Save of a sheet not yet named, ask for the name in the folder Open uses.
+        If saveas Then
+            Dim UserPath As String = MathSet.UserPath & "\" & MathSet.UserName
+            System.IO.Directory.CreateDirectory(UserPath)
+            cdlFileIOSave.Filter = AppName & " files (*" & FileSuffix & ")|*" & FileSuffix
+            cdlFileIOSave.FilterIndex = 1
+            cdlFileIOSave.InitialDirectory = UserPath
+            If cdlFileIOSave.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
+            Savefilename = cdlFileIOSave.FileName
+            SavefilenameFlag = True
+        End If
+
+        ' The header keys mnuOpen_Click reads, then "End", then one row per question: its topic
+        ' code and its number of parts. Text is quoted with any quote doubled, and booleans are
+        ' written as #TRUE#/#FALSE#; the spacings are quoted, since a decimal comma would split them.
+        Dim header As Object(,) = {{"Title", txtTitle.Text}, {"Blurb", txtBlurb.Text}, {"Examtitle", ExamTitle}, {"Examrubric", ExamRubric}, _
+            {"Schoolname", ExamSchoolName}, {"Examdate", ExamDate}, {"Examgroup", ExamGroup}, {"Examtime", ExamTime}, _
+            {"fTrapeziumArea", CInt(mnuTrapeziumArea.CheckState)}, {"fCircleAreaCircumference", CInt(mnuCircleAreaCircumference.CheckState)}, _
+            {"fPrismVolume", CInt(mnuPrismVolume.CheckState)}, {"fCylinderVolumeArea", CInt(mnuCylinderVolumeArea.CheckState)}, _
+            {"fConeVolumeArea", CInt(mnuConeVolumeArea.CheckState)}, {"fSphereVolumeArea", CInt(mnuSphereVolumeArea.CheckState)}, _
+            {"fPythagoras", CInt(mnuPythagoras.CheckState)}, {"fSOHCAHTOA", CInt(mnuSOHCAHTOA.CheckState)}, _
+            {"fSineCosineRule", CInt(mnuSineCosineRule.CheckState)}, {"fQuadraticFormula", CInt(mnuQuadraticFormula.CheckState)}, _
+            {"SpaceBeforeMain", CStr(SpcBeforeMain)}, {"SpaceBeforeSub", CStr(SpcBeforeSub)}, _
+            {"FontName", optFontname}, {"FontSize", optFontsize}, {"Style", optStyle}, {"Formulae", optFormulae}, {"Examples", optExamples}, _
+            {"Exam", optExamStyle}, {"WorkingSpace", optWorkingSpace}, {"HideAnswers", optHideAnswers}, {"MarginTop", MarginTop}, _
+            {"MarginBottom", MarginBottom}, {"MarginLeft", MarginLeft}, {"MarginRight", MarginRight}, {"Seed", optSeed}, {"End", 0}}
+        Dim quote = Function(s As String) Chr(34) & Replace(s, Chr(34), Chr(34) & Chr(34)) & Chr(34)
+        Dim i As Integer
+        Dim v As Object
+        Try
+            Using fileWriter As New System.IO.StreamWriter(Savefilename)
+                For i = 0 To header.GetUpperBound(0)
+                    v = header(i, 1)
+                    If TypeOf v Is Boolean Then v = If(v, "#TRUE#", "#FALSE#") Else If TypeOf v IsNot Integer Then v = quote(v)
+                    fileWriter.WriteLine(quote(header(i, 0)) & "," & v)
+                Next
+                For i = 0 To NumQ - 1
+                    fileWriter.WriteLine(quote(lvwSheet.Items(i).Tag) & "," & quote(lvwSheet.Items(i).SubItems(1).Text))
+                Next
+            End Using
+        Catch
+            MsgBox("File not saved", MsgBoxStyle.Exclamation, "Warning")
+            Exit Sub
+        End Try
+        DirtyFlag = False
+
     End Sub
 
 End Class
