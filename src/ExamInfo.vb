@@ -6,8 +6,9 @@
 ''' </summary>
 Partial Class ExamInfo
 
-    ' True while the controls are being filled from the globals, so no change is recorded.
-    Private Loading As Boolean
+    ' True until the window has loaded and while its controls are filled from the globals, so
+    ' neither the designer's starting values nor the filling is taken as a change.
+    Private Loading As Boolean = True
 
     Private Sub ExamInfo_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, MyBase.Activated
         Loading = True

@@ -10,7 +10,9 @@ Public Class FormsAndSaveTests
         optStyle = 2 : optHideAnswers = False : SpcBeforeSub = 0.2 : optFontsize = 12 : MarginTop = 10 : DirtyFlag = False
         Forms.FrontEnd.mnuEditOptions_Click(Nothing, EventArgs.Empty)
         Dim o = Forms.Options
+        Windows.Forms.Application.DoEvents()
         Assert.Equal(2, o.cmbStyle.SelectedIndex)
+        Assert.False(DirtyFlag)
         o.cmbStyle.SelectedIndex = 4
         o.chkHideAnswers.Checked = True
         o.nudSpcBeforeSub.Value = 0.7D
@@ -29,6 +31,7 @@ Public Class FormsAndSaveTests
         Forms.FrontEnd.mnuExamFrontCover.PerformClick()
         Dim x = Forms.ExamInfo
         Assert.Equal("[Set/Class]", x.txtGroup.Text)
+        Assert.False(DirtyFlag)
         x.txtGroup.Text = "10X"
         x.txtRubric.Text = "Answer all." & vbCrLf & "No calculators."
         x.chkExam.Checked = True
