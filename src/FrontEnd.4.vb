@@ -108,9 +108,13 @@ Partial Friend Class FrontEnd
     ''' </summary>
     Private Sub PrintBlock(ByVal label As String, ByVal heading As String, ByVal parts As List(Of String), ByVal letters As Boolean)
         Dim nw As Single = TextLength("55: "), x0 As Single = MarginLeft * 0.1 + nw, bottom As Single = 29.7 - MarginBottom * 0.1
-        Dim lw As Single = If(letters And parts.Count > 1, TextLength("m) "), 0), gap As Single = optFontsize * 0.01
+        Dim lw As Single = If(letters And parts.Count > 1, TextLength("m) "), 0), gap As Single = optFontsize * 0.01, r, k As Integer
         Dim head = ModPrint.Layout(heading, optFontsize), boxes = parts.Select(Function(s) ModPrint.Layout(s, optFontsize)).ToList
-        Dim cols = Math.Max(1, Math.Min(6, boxes.Count)), r, k As Integer
+        ' A part wider than the page is set smaller to fit.
+        For k = 0 To boxes.Count - 1
+            If boxes(k).W + lw > PrintWidth - nw Then boxes(k) = ModPrint.Layout(parts(k), optFontsize * (PrintWidth - nw - lw) / boxes(k).W)
+        Next
+        Dim cols = Math.Max(1, Math.Min(6, boxes.Count))
         Do While cols > 1 AndAlso boxes.Max(Function(o) o.W) + lw + nw / 2 > (PrintWidth - nw) / cols
             cols -= 1
         Loop

@@ -273,8 +273,8 @@ Public Module ModPrint
         Dim t = -b.A + 0.05 * b.Em, u = b.D - 0.05 * b.Em, m = (t + u) / 2, w = b.W, e = b.Em
         Dim px() As Double = {}, py() As Double = {}
         Select Case b.Fence
-            Case "(" : px = {0.85 * w, -0.2 * w, -0.2 * w, 0.85 * w} : py = {t, t + (u - t) / 3, u - (u - t) / 3, u}
-            Case ")" : px = {0.15 * w, 1.2 * w, 1.2 * w, 0.15 * w} : py = {t, t + (u - t) / 3, u - (u - t) / 3, u}
+            Case "(" : px = {0.85 * w, -0.05 * w, -0.05 * w, 0.85 * w} : py = {t, t + (u - t) / 3, u - (u - t) / 3, u}
+            Case ")" : px = {0.15 * w, 1.05 * w, 1.05 * w, 0.15 * w} : py = {t, t + (u - t) / 3, u - (u - t) / 3, u}
             Case "I" : px = {0.95 * w, 0.8 * w, 0.55 * w, 0.5 * w, 0.45 * w, 0.2 * w, 0.05 * w} : py = {t + 0.12 * e, t - 0.05 * e, t, m, u, u + 0.05 * e, u - 0.12 * e}
             Case "[" : b.Rule(0.85 * w, t, 0.3 * w, t) : b.Rule(0.3 * w, t, 0.3 * w, u) : b.Rule(0.3 * w, u, 0.85 * w, u)
             Case "]" : b.Rule(0.15 * w, t, 0.7 * w, t) : b.Rule(0.7 * w, t, 0.7 * w, u) : b.Rule(0.7 * w, u, 0.15 * w, u)
