@@ -85,10 +85,10 @@ Partial Module MathSet
                 expand3()
             Case "factor2"
                 factor2()
-            'Case "completesquare"
-                'completesquare()
-            'Case "algfractions1"
-                'algfractions1()
+            Case "completesquare"
+                completesquare()
+            Case "algfractions1"
+                algfractions1()
             Case "rearrange"
                 rearrange()
             Case "equations1"
@@ -97,12 +97,12 @@ Partial Module MathSet
                 proportion()
             Case "simeqn"
                 simeqn()
-            'Case "quadsolve"
-                'quadsolve()
+            Case "quadsolve"
+                quadsolve()
             Case "inequals"
                 inequals()
-            'Case "regions"
-                'regions()
+            Case "regions"
+                regions()
             Case "sequence"
                 sequence()
             Case "functions"
@@ -144,24 +144,24 @@ Partial Module MathSet
 
             Case "transformations"
                 transformations2()
-            'Case "scatter"
-                'scatter()
-            'Case "piechart"
-                'piechart()
-            'Case "cumfreq"
-                'cumfreq()
-            'Case "freqdensity"
-                'freqdensity()
+            Case "scatter"
+                scatter()
+            Case "piechart"
+                piechart()
+            Case "cumfreq"
+                cumfreq()
+            Case "freqdensity"
+                freqdensity()
             Case "stat1"
                 stat1()
-            'Case "prob1"
-                'prob1()
+            Case "prob1"
+                prob1()
 
             'GCSE HM TOPICS
             Case "definitions"
                 definitions()
-            'Case "polynomial1"
-                'polynomial1()
+            Case "polynomial1"
+                polynomial1()
             Case "proof"
                 proof()
             Case "binomial"
@@ -188,29 +188,29 @@ Partial Module MathSet
             'ST S1 questions
             Case "ST_definitions"
                 ST_definitions()
-            'Case "ST_binomial"
-                'ST_binomial()
-            'Case "ST_locspread"
-                'ST_locspread()
+            Case "ST_binomial"
+                ST_binomial()
+            Case "ST_locspread"
+                ST_locspread()
             Case "ST_correlation"
                 ST_correlation()
             Case "ST_venn"
                 ST_venn()
-            'Case "ST_normal"
-                'ST_normal()
+            Case "ST_normal"
+                ST_normal()
 
             'ST D1 questions
             Case "d1network"
                 d1network()
             Case "d1packing"
                 d1packing()
-            'Case "d1sorting"
-                'd1sorting()
+            Case "d1sorting"
+                d1sorting()
 
             Case "d1order"
                 d1order()
-            'Case "d1LP"
-                'd1LP()
+            Case "d1LP"
+                d1LP()
 
             Case "d1simplex"
                 d1simplex()
