@@ -6,7 +6,7 @@ Public Class PrintTests
     Public Sub PrintHoldsQuestionsAndAnswers()
         Dim f As New FrontEnd
         UserPath = IO.Path.GetTempPath() : UserName = "printtest"
-        optFontname = 0 : optFontsize = 12 : optWorkingSpace = 1 : optStyle = 2
+        optFontname = 0 : optFontsize = 12 : optWorkingSpace = 0 : optStyle = 2
         MarginTop = 15 : MarginBottom = 15 : MarginLeft = 15 : MarginRight = 15
         f.lvwSheet.Items.Add("1").SubItems.Add("3")
         f.lvwSheet.Items(0).Tag = "tables.7"
