@@ -1,8 +1,8 @@
 ''' <summary>
 ''' The exam front cover window, opened modeless from its menu item. It shows the exam globals when
-''' it loads and each time it is activated; a change in a control writes its global and marks the
-''' sheet changed, and a change of the exam style, which FrontEnd shows as chkExam, also refreshes
-''' FrontEnd through UpdateOptions.
+''' it loads and whenever FrontEnd.UpdateOptions runs; a change in a control writes its global and
+''' marks the sheet changed, and a change of the exam style, which FrontEnd shows as chkExam, also
+''' refreshes FrontEnd through UpdateOptions.
 ''' </summary>
 Partial Class ExamInfo
 
@@ -10,7 +10,14 @@ Partial Class ExamInfo
     ' neither the designer's starting values nor the filling is taken as a change.
     Private Loading As Boolean = True
 
-    Private Sub ExamInfo_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, MyBase.Activated
+    Private Sub ExamInfo_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        UpdateOptions()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the globals in the controls. FrontEnd.UpdateOptions calls it while the window is open.
+    ''' </summary>
+    Public Sub UpdateOptions()
         Loading = True
         txtSchoolName.Text = ExamSchoolName
         txtTitle.Text = ExamTitle

@@ -1,8 +1,8 @@
 ''' <summary>
 ''' The print options window, opened modeless from Edit > Options. It shows the option globals when
-''' it loads and each time it is activated; a change in a control writes its global and marks the
-''' sheet changed, and a change of font size or working space, which FrontEnd shows as well, also
-''' refreshes FrontEnd through UpdateOptions.
+''' it loads and whenever FrontEnd.UpdateOptions runs; a change in a control writes its global and
+''' marks the sheet changed, and a change of font size or working space, which FrontEnd shows as
+''' well, also refreshes FrontEnd through UpdateOptions.
 ''' </summary>
 Partial Class Options
 
@@ -10,7 +10,14 @@ Partial Class Options
     ' neither the designer's starting values nor the filling is taken as a change.
     Private Loading As Boolean = True
 
-    Private Sub Options_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, MyBase.Activated
+    Private Sub Options_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        UpdateOptions()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the globals in the controls. FrontEnd.UpdateOptions calls it while the window is open.
+    ''' </summary>
+    Public Sub UpdateOptions()
         Loading = True
         ' The font list is the one the PDF code picks from, so the index is optFontname.
         If cmbFont.Items.Count = 0 Then cmbFont.Items.AddRange(fontlist)

@@ -7,8 +7,9 @@ Public Class FormsAndSaveTests
 
     <Fact>
     Public Sub OptionsControlsSetPrintOptions()
+        Dim fe = Forms.FrontEnd
         optStyle = 2 : optHideAnswers = False : SpcBeforeSub = 0.2 : optFontsize = 12 : MarginTop = 10 : DirtyFlag = False
-        Forms.FrontEnd.mnuEditOptions_Click(Nothing, EventArgs.Empty)
+        fe.mnuEditOptions_Click(Nothing, EventArgs.Empty)
         Dim o = Forms.Options
         Windows.Forms.Application.DoEvents()
         Assert.Equal(2, o.cmbStyle.SelectedIndex)
@@ -27,8 +28,9 @@ Public Class FormsAndSaveTests
 
     <Fact>
     Public Sub ExamInfoControlsSetExamFieldsAndFrontEnd()
+        Dim fe = Forms.FrontEnd
         ExamGroup = "[Set/Class]" : optExamStyle = False : DirtyFlag = False
-        Forms.FrontEnd.mnuExamFrontCover.PerformClick()
+        fe.mnuExamFrontCover.PerformClick()
         Dim x = Forms.ExamInfo
         Assert.Equal("[Set/Class]", x.txtGroup.Text)
         Assert.False(DirtyFlag)
@@ -38,7 +40,7 @@ Public Class FormsAndSaveTests
         Assert.Equal("10X", ExamGroup)
         Assert.Equal("Answer all." & vbCrLf & "No calculators.", ExamRubric)
         Assert.True(optExamStyle)
-        Assert.True(Forms.FrontEnd.chkExam.Checked)
+        Assert.True(fe.chkExam.Checked)
         Assert.True(DirtyFlag)
         x.butClose.PerformClick()
     End Sub
