@@ -110,7 +110,7 @@ Partial Class Options
         'cmbWorkingSpace
         '
         Me.cmbWorkingSpace.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.cmbWorkingSpace.Items.AddRange(New Object() {"None", "1", "2", "3", "4"})
+        Me.cmbWorkingSpace.Items.AddRange(New Object() {"None", "Small", "Medium", "Large", "Extra large"})
         Me.cmbWorkingSpace.Location = New System.Drawing.Point(150, 99)
         Me.cmbWorkingSpace.Name = "cmbWorkingSpace"
         Me.cmbWorkingSpace.Size = New System.Drawing.Size(170, 21)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The print options window, opened modeless from Edit > Options. It shows the option globals when
+''' The print options window, opened modeless from Print Options. It shows the option globals when
 ''' it loads and whenever FrontEnd.UpdateOptions runs; a change in a control writes its global and
 ''' marks the sheet changed, and a change of font size or working space, which FrontEnd shows as
 ''' well, also refreshes FrontEnd through UpdateOptions.
