@@ -7,6 +7,7 @@ Public Class FormsAndSaveTests
 
     <Fact>
     Public Sub OptionsControlsSetPrintOptions()
+        ' FrontEnd is made first: under Mono its designer part sets optFontsize through nudFontSize.
         Dim fe = Forms.FrontEnd
         optStyle = 2 : optHideAnswers = False : SpcBeforeSub = 0.2 : optFontsize = 12 : MarginTop = 10 : DirtyFlag = False
         fe.mnuEditOptions_Click(Nothing, EventArgs.Empty)
