@@ -77,8 +77,8 @@ Partial Class Options
         'nudFontSize
         '
         Me.nudFontSize.Location = New System.Drawing.Point(150, 41)
-        Me.nudFontSize.Maximum = New Decimal(New Integer() {48, 0, 0, 0})
-        Me.nudFontSize.Minimum = New Decimal(New Integer() {6, 0, 0, 0})
+        Me.nudFontSize.Maximum = New Decimal(New Integer() {99, 0, 0, 0})
+        Me.nudFontSize.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
         Me.nudFontSize.Name = "nudFontSize"
         Me.nudFontSize.Size = New System.Drawing.Size(60, 20)
         Me.nudFontSize.TabIndex = 1
