@@ -77,8 +77,8 @@ Partial Class Options
         'nudFontSize
         '
         Me.nudFontSize.Location = New System.Drawing.Point(150, 41)
-        Me.nudFontSize.Maximum = New Decimal(New Integer() {48, 0, 0, 0})
-        Me.nudFontSize.Minimum = New Decimal(New Integer() {6, 0, 0, 0})
+        Me.nudFontSize.Maximum = New Decimal(New Integer() {99, 0, 0, 0})
+        Me.nudFontSize.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
         Me.nudFontSize.Name = "nudFontSize"
         Me.nudFontSize.Size = New System.Drawing.Size(60, 20)
         Me.nudFontSize.TabIndex = 1
@@ -110,7 +110,7 @@ Partial Class Options
         'cmbWorkingSpace
         '
         Me.cmbWorkingSpace.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.cmbWorkingSpace.Items.AddRange(New Object() {"None", "1", "2", "3", "4"})
+        Me.cmbWorkingSpace.Items.AddRange(New Object() {"None", "Small", "Medium", "Large", "Extra large"})
         Me.cmbWorkingSpace.Location = New System.Drawing.Point(150, 99)
         Me.cmbWorkingSpace.Name = "cmbWorkingSpace"
         Me.cmbWorkingSpace.Size = New System.Drawing.Size(170, 21)
