@@ -10,7 +10,7 @@ Friend Module Harness
         RandomClass = New Random(seed)
         resetvars()
         classpdf = New DoPDF : optFontsize = 12 : MarginLeft = 15 : MarginRight = 15
-        DecimalSeparator = "." : ListSeparator = ","
+        DecimalSeparator = "." : ListSeparator = "," : optWorkingSpace = 0
     End Sub
 
     ''' <summary>Sets a pool to the given entries, drawn in this order on the first pass.</summary>
