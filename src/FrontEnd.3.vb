@@ -108,7 +108,7 @@ Partial Friend Class FrontEnd
     ''' Double-clicking a question leaf, or clicking the arrow with one selected, adds it to the sheet
     ''' as Open builds a row, with nudParts parts. Courses, areas and topics have no Tag and add nothing.
     ''' </summary>
-    Private Sub picArrow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picArrow.Click, tvwMenu.NodeMouseDoubleClick
+    Public Sub picArrow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picArrow.Click, tvwMenu.NodeMouseDoubleClick
 
         nodA = If(TypeOf e Is TreeNodeMouseClickEventArgs, CType(e, TreeNodeMouseClickEventArgs).Node, tvwMenu.SelectedNode)
         If nodA Is Nothing OrElse CStr(nodA.Tag) = "" Then Exit Sub
