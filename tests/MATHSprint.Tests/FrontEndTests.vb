@@ -33,9 +33,12 @@ Public Class FrontEndTests
         f.lvwSheet.Items(0).Selected = True
         f.butDelete.PerformClick()
         Assert.Equal({"1|2|Surds - Rationalise a/√b  [Number]|surds.3"}, Rows())
+        f.mnuPythagoras.PerformClick()
+        Assert.True(f.mnuPythagoras.Checked And optFormulae)
         DirtyFlag = False
         f.mnuNew_Click(f, EventArgs.Empty)
         Assert.Empty(Rows())
+        Assert.False(f.mnuPythagoras.Checked Or optFormulae)
     End Sub
 
     <Fact>
