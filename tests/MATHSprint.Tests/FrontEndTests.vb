@@ -2,9 +2,8 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' The main window as the program starts it: rows put on the sheet from the topic tree, and every
-''' leaf of the tree reaching a generator. It runs alone, since it resets the shared pools.
+''' leaf of the tree reaching a generator that fills every part with a question and an answer.
 ''' </summary>
-<Collection("FrontEnd")>
 Public Class FrontEndTests
     Private Shared ReadOnly f As FrontEnd = Started()
 
@@ -47,16 +46,14 @@ Public Class FrontEndTests
         For Each leaf In From c In f.tvwMenu.Nodes.Cast(Of TreeNode) From a In c.Nodes.Cast(Of TreeNode) From t In a.Nodes.Cast(Of TreeNode) From l In t.Nodes.Cast(Of TreeNode) Select l
             Try
                 Reset()
-                Gen(leaf.Tag)
-                If q(1, 1) = "" Then failed.Add(leaf.Tag)
+                Gen(leaf.Tag, 4)
+                For p = 1 To 4
+                    If q(1, p) = "" Or an(1, p) = "" Then failed.Add(leaf.Tag & " part " & p & " empty") : Exit For
+                Next
             Catch ex As Exception
                 failed.Add(leaf.Tag & " " & ex.Message)
             End Try
         Next
         Assert.True(failed.Count = 0, String.Join(vbLf, failed))
     End Sub
-End Class
-
-<CollectionDefinition("FrontEnd", DisableParallelization:=True)>
-Public Class FrontEndCollection
 End Class
