@@ -288,9 +288,13 @@ Partial Friend Class FrontEnd
     End Sub
 
     Private Sub MainMenu1_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles MainMenu1.ItemClicked
-        ' Only the item tagged "BUY" opens the purchase page.
+        ' Only the item tagged "BUY" opens the purchase page; where no viewer can start, it says where the page is.
         If e.ClickedItem.Tag = "BUY" Then
-            System.Diagnostics.Process.Start(MathSet.MPWebBuy)
+            Try
+                System.Diagnostics.Process.Start(MathSet.MPWebBuy)
+            Catch
+                MsgBox("The purchase page is " & MathSet.MPWebBuy, MsgBoxStyle.Information, AppName)
+            End Try
         End If
 
     End Sub
