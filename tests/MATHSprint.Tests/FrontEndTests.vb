@@ -42,18 +42,6 @@ Public Class FrontEndTests
 
     <Fact>
     Public Sub EveryLeafReachesAGenerator()
-        Dim failed As New List(Of String)
-        For Each leaf In From c In f.tvwMenu.Nodes.Cast(Of TreeNode) From a In c.Nodes.Cast(Of TreeNode) From t In a.Nodes.Cast(Of TreeNode) From l In t.Nodes.Cast(Of TreeNode) Select l
-            Try
-                Reset()
-                Gen(leaf.Tag, 4)
-                For p = 1 To 4
-                    If q(1, p) = "" Or an(1, p) = "" Then failed.Add(leaf.Tag & " part " & p & " empty") : Exit For
-                Next
-            Catch ex As Exception
-                failed.Add(leaf.Tag & " " & ex.Message)
-            End Try
-        Next
-        Assert.True(failed.Count = 0, String.Join(vbLf, failed))
+        AssertEveryPartFilled((From c In f.tvwMenu.Nodes.Cast(Of TreeNode) From a In c.Nodes.Cast(Of TreeNode) From t In a.Nodes.Cast(Of TreeNode) From l In t.Nodes.Cast(Of TreeNode) Select tag = CStr(l.Tag)), 4)
     End Sub
 End Class

@@ -9,14 +9,7 @@ Public Class GenAlgebra2Tests
 
     <Fact>
     Public Sub EveryCodeGivesAQuestionAndAnAnswer()
-        For Each tag In {"completesquare.1/2/3/11/12/21", "algfractions1.1/2/11/12/21/22/31", "quadsolve.1/2/3/4/11/12",
-                         "polynomial1.1/2/3/4/5", "regions.1/2/3/11/21"}
-            Dim n = tag.Split("/"c).Length
-            Gen(tag, n)
-            For i = 1 To n
-                Assert.False(String.IsNullOrEmpty(q(1, i)) Or String.IsNullOrEmpty(an(1, i)), tag & " part " & i)
-            Next
-        Next
+        AssertEveryPartFilled({"completesquare.1/2/3/11/12/21", "algfractions1.1/2/11/12/21/22/31", "quadsolve.1/2/3/4/11/12", "polynomial1.1/2/3/4/5", "regions.1/2/3/11/21"}, 24, 3)
     End Sub
 
     <Fact>

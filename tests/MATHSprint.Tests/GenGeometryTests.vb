@@ -6,16 +6,7 @@ Public Class GenGeometryTests
 
     <Fact>
     Public Sub EveryCodeFillsEveryPart()
-        For Each tag In {"angles.1/2/3/11/12/13/14/21/31", "mensur.1/2/3/4/5/11/12/13/14/21",
-                         "mensur3D.1/2/3/4/5/6/7/11/12/13/14/21", "vectorA.1/2/3/11/12/13/21"}
-            For seed = 1 To 3
-                Reset(seed)
-                Gen(tag, 24)
-                For i = 1 To 24
-                    Assert.False(q(1, i) = "" Or an(1, i) = "", tag & " part " & i & ", seed " & seed)
-                Next
-            Next
-        Next
+        AssertEveryPartFilled({"angles.1/2/3/11/12/13/14/21/31", "mensur.1/2/3/4/5/11/12/13/14/21", "mensur3D.1/2/3/4/5/6/7/11/12/13/14/21", "vectorA.1/2/3/11/12/13/21"}, 24, 3)
     End Sub
 
     <Fact>

@@ -9,15 +9,7 @@ Public Class GenGraphsTests
 
     <Fact>
     Public Sub EveryCodeGivesQuestionAndAnswer()
-        For Each tag In {"coords.1/2/11/12/13/21", "lineargraph.1/2/3/11/12/13/21/22/31", "circletangent.1/2/3/11/21",
-                         "plotgraph.1/2/3/4/11", "sketchgraph.1/2/11/12/21", "transformgraph.1/2/3/4/5/6/11"}
-            Dim n = tag.Split("/"c).Length * 2
-            Gen(tag, n)
-            For i = 1 To n
-                Assert.False(String.IsNullOrEmpty(q(1, i)), tag & " part " & i)
-                Assert.False(String.IsNullOrEmpty(an(1, i)), tag & " answer " & i)
-            Next
-        Next
+        AssertEveryPartFilled({"coords.1/2/11/12/13/21", "lineargraph.1/2/3/11/12/13/21/22/31", "circletangent.1/2/3/11/21", "plotgraph.1/2/3/4/11", "sketchgraph.1/2/11/12/21", "transformgraph.1/2/3/4/5/6/11"}, 24, 3)
     End Sub
 
     <Fact>

@@ -9,17 +9,7 @@ Public Class GenNumberAlgebraTests
 
     <Fact>
     Public Sub EveryCodeGivesQuestionAndAnswer()
-        For seed = 1 To 5
-            Reset(seed)
-            For Each t In {"bounds.1/2/3/11/12/21/22/23/24/25", "expand1.1/2/3/4/5/11/12/13", "proportion.1/2/3/4/11/12/13/21", "sequence.1/2/3/4/11/21", "functions.1/2/11/12/13/21"}
-                Gen(t, t.Split("/"c).Length)
-                Assert.Equal(t.Split("/"c).Length, NumParts(1))
-                For i = 1 To NumParts(1)
-                    Assert.NotEqual("", q(1, i))
-                    Assert.NotEqual("", an(1, i))
-                Next
-            Next
-        Next
+        AssertEveryPartFilled({"bounds.1/2/3/11/12/21/22/23/24/25", "expand1.1/2/3/4/5/11/12/13", "proportion.1/2/3/4/11/12/13/21", "sequence.1/2/3/4/11/21", "functions.1/2/11/12/13/21"}, 24, 3)
     End Sub
 
     <Fact>

@@ -9,15 +9,7 @@ Public Class GenS1D1Tests
 
     <Fact>
     Public Sub EveryCodeGivesQuestionAndAnswer()
-        For Each tag In {"ST_binomial.1/2/3/11/12/13/21", "ST_locspread.1/2/3/11/12/21", "ST_normal.1/2/3/11/12/13",
-                         "d1sorting.1/2/11/21/31", "d1LP.1/2/3/4/5"}
-            Dim n = tag.Split("/"c).Length * 2
-            Gen(tag, n)
-            For i = 1 To n
-                Assert.False(String.IsNullOrEmpty(q(1, i)), tag & " part " & i)
-                Assert.False(String.IsNullOrEmpty(an(1, i)), tag & " answer " & i)
-            Next
-        Next
+        AssertEveryPartFilled({"ST_binomial.1/2/3/11/12/13/21", "ST_locspread.1/2/3/11/12/21", "ST_normal.1/2/3/11/12/13", "d1sorting.1/2/11/21/31", "d1LP.1/2/3/4/5"}, 24, 3)
     End Sub
 
     <Fact>

@@ -15,17 +15,7 @@ Public Class GenStatsTests
 
     <Fact>
     Public Sub EveryCodeGivesQuestionAndAnswer()
-        For seed = 1 To 5
-            Reset(seed)
-            For Each t In {"scatter.1/2/3/4", "piechart.1/2/3/4", "cumfreq.1/2/3/4/5", "freqdensity.1/2/3/4", "prob1.1/2/3/4/5/11/21/22/31"}
-                Gen(t, t.Split("/"c).Length)
-                Assert.Equal(t.Split("/"c).Length, NumParts(1))
-                For i = 1 To NumParts(1)
-                    Assert.NotEqual("", q(1, i))
-                    Assert.NotEqual("", an(1, i))
-                Next
-            Next
-        Next
+        AssertEveryPartFilled({"scatter.1/2/3/4", "piechart.1/2/3/4", "cumfreq.1/2/3/4/5", "freqdensity.1/2/3/4", "prob1.1/2/3/4/5/11/21/22/31"}, 24, 3)
     End Sub
 
     <Fact>

@@ -22,4 +22,26 @@ Friend Module Harness
     Sub Gen(ByVal code As String, Optional ByVal parts As Integer = 1)
         qgen(code, 1, parts)
     End Sub
+
+    ''' <summary>
+    ''' Generates each topic code from seeds 1 to seeds with the given number of parts, and fails
+    ''' naming every code that throws or leaves a part without a question or an answer.
+    ''' </summary>
+    Sub AssertEveryPartFilled(ByVal codes As IEnumerable(Of String), ByVal parts As Integer, Optional ByVal seeds As Integer = 1)
+        Dim failed As New List(Of String)
+        For Each code In codes
+            For seed = 1 To seeds
+                Try
+                    Reset(seed)
+                    Gen(code, parts)
+                    For p = 1 To parts
+                        If q(1, p) = "" Or an(1, p) = "" Then failed.Add(code & " seed " & seed & " part " & p & " empty") : Exit For
+                    Next
+                Catch ex As Exception
+                    failed.Add(code & " seed " & seed & ": " & ex.Message)
+                End Try
+            Next
+        Next
+        Assert.True(failed.Count = 0, String.Join(vbLf, failed))
+    End Sub
 End Module
