@@ -51,6 +51,13 @@ Public Class SupportTypeTests
     End Sub
 
     <Fact>
+    Public Sub FractionsOfTheDefiniteIntegralInIntegrate1()
+        Pool("+-ran1-10", "3") : Pool("ran1-6", "3") : Pool("intlimPos", "1/2")
+        Gen("integrate1.42")
+        Assert.EndsWith("<cr> = (24) <#minus> (3) = 21", an(1, 1))
+    End Sub
+
+    <Fact>
     Public Sub SumsCollectLikeTerms()
         Pool("-alwayspair1-10", "3/-5")
         Pool("tx", "y")
