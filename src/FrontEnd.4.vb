@@ -104,10 +104,11 @@ Partial Friend Class FrontEnd
     ''' <summary>
     ''' Prints a question or answer: its label in the margin and its heading, then the parts, lettered
     ''' when there are several, in as many columns as the widest allows. A row that does not fit
-    ''' goes onto a new page, and the heading stays with the first row.
+    ''' goes onto a new page, and the heading stays with the first row. The margin holds the sheet's
+    ''' widest question number, and at least two digits.
     ''' </summary>
     Private Sub PrintBlock(ByVal label As String, ByVal heading As String, ByVal parts As List(Of String), ByVal letters As Boolean)
-        Dim nw As Single = TextLength("55: "), x0 As Single = MarginLeft * 0.1 + nw, bottom As Single = 29.7 - MarginBottom * 0.1
+        Dim nw As Single = TextLength(Math.Max(55, lvwSheet.Items.Count) & ": "), x0 As Single = MarginLeft * 0.1 + nw, bottom As Single = 29.7 - MarginBottom * 0.1
         Dim lw As Single = If(letters And parts.Count > 1, TextLength("m) "), 0), gap As Single = optFontsize * 0.01, r, k As Integer
         Dim head = ModPrint.Layout(heading, optFontsize), boxes = parts.Select(Function(s) ModPrint.Layout(s, optFontsize)).ToList
         ' A part wider than the page is set smaller to fit.

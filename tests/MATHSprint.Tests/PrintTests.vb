@@ -10,15 +10,21 @@ Public Class PrintTests
         MarginTop = 15 : MarginBottom = 15 : MarginLeft = 15 : MarginRight = 15
         f.lvwSheet.Items.Add("1").SubItems.Add("3")
         f.lvwSheet.Items(0).Tag = "tables.7"
+        ' From question 100 on, the numbers are wider than the margin that 99 questions need.
+        For j = 2 To 120
+            f.lvwSheet.Items.Add(CStr(j)).SubItems.Add("1")
+            f.lvwSheet.Items(j - 1).Tag = "tables.7"
+        Next
         f.txtTitle.Text = "Sevens"
         optShowQuestions = True : optShowAnswers = True
-        Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & f.PrintPDF() & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim p = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & f.PrintPDF() & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim text = p.StandardOutput.ReadToEnd()
         For j = 1 To 3
             For Each n As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(q(1, j) & " " & an(1, j), "\d+")
                 Assert.Contains(n.Value, text)
             Next
         Next
+        Assert.Matches("\s100: +\S[\s\S]*\s120: +\S", text)
     End Sub
 
     <Fact>
