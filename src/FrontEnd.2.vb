@@ -270,6 +270,10 @@ Partial Friend Class FrontEnd
     End Sub
 
     Public Sub mnuRegisterMP_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuRegisterMP.Click
+        Dim key As String = InputBox("Enter your registration key:", "Register")
+        If key = "" Then Exit Sub
+        ' The licence server decides; a refused key leaves the demonstration version in place.
+        If Not LicenceServer.Register(key) Then MsgBox("The registration key was not accepted.", MsgBoxStyle.Exclamation, AppName)
     End Sub
 
 

@@ -1,8 +1,9 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The main window as the program starts it: rows put on the sheet from the topic tree, and every
-''' leaf of the tree reaching a generator that fills every part with a question and an answer.
+''' The main window as the program starts it: rows put on the sheet from the topic tree, every
+''' leaf of the tree reaching a generator that fills every part with a question and an answer, and
+''' the Help menu's Register and Instructions.
 ''' </summary>
 Public Class FrontEndTests
     Private Shared ReadOnly f As FrontEnd = Started()
@@ -43,5 +44,60 @@ Public Class FrontEndTests
     <Fact>
     Public Sub EveryLeafReachesAGenerator()
         AssertEveryPartFilled((From c In f.tvwMenu.Nodes.Cast(Of TreeNode) From a In c.Nodes.Cast(Of TreeNode) From t In a.Nodes.Cast(Of TreeNode) From l In t.Nodes.Cast(Of TreeNode) Select tag = CStr(l.Tag)), 4)
+    End Sub
+
+    ''' <summary>
+    ''' Starts a timer that answers the modal windows as they open: into one with a text box it types
+    ''' the key and clicks OK, and any other it closes. Each window's title is added to shown.
+    ''' </summary>
+    Private Shared Function Answering(ByVal key As String, ByVal shown As List(Of String)) As Timer
+        Answering = New Timer With {.Interval = 200}
+        AddHandler Answering.Tick, Sub()
+                                       Dim w = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(m) m.Modal)
+                                       If w Is Nothing Then Exit Sub
+                                       shown.Add(w.Text)
+                                       Dim box = AllControls(w).OfType(Of TextBox).FirstOrDefault
+                                       If box Is Nothing Then w.Close() : Exit Sub
+                                       box.Text = key
+                                       AllControls(w).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                                   End Sub
+        Answering.Start()
+    End Function
+
+    Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
+    End Function
+
+    <Fact>
+    Public Sub RegisterRefusesAKeyAndStaysDemonstration()
+        Dim shown As New List(Of String), t = Answering("ABCD-1234", shown)
+        f.mnuRegisterMP_Click(Nothing, EventArgs.Empty)
+        t.Stop()
+        Assert.Equal({"Register", AppName}, shown.ToArray)
+        Assert.True(SchoolName = "")
+    End Sub
+
+    <Fact>
+    Public Sub InstructionsReachTheOpenerWithThePdfBesideTheProgram()
+        ' stubs/rundll32.exe hands the path to xdg-open; the one here writes it down.
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "helptest")).FullName, opened = IO.Path.Combine(dir, "opened")
+        IO.File.Delete(opened)
+        IO.File.WriteAllText(IO.Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > " & opened & ".new && mv " & opened & ".new " & opened & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(dir, "xdg-open")).WaitForExit()
+        Dim stubs = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs"))
+        Environment.SetEnvironmentVariable("PATH", dir & ":" & stubs & ":" & Environment.GetEnvironmentVariable("PATH"))
+        ' Under the test host, Application.StartupPath is the host's folder; the program is copied to this one.
+        AppPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
+        ' An error from the handler would be a modal notice; the timer closes it and notes its title.
+        Dim shown As New List(Of String), t = Answering("", shown)
+        f.mnuMPHelp_Click(Nothing, EventArgs.Empty)
+        t.Stop()
+        Assert.Empty(shown)
+        For i = 1 To 50
+            If IO.File.Exists(opened) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.EndsWith("/MATHSprint instructions.pdf", IO.File.ReadAllText(opened))
+        Assert.True(IO.File.Exists(IO.File.ReadAllText(opened)))
     End Sub
 End Class
