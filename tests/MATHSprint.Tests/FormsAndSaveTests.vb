@@ -114,17 +114,11 @@ Public Class FormsAndSaveTests
         Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".msp")
         Dim fe = Sheet(file, "tables.7")
         ' The notice is modal: a timer on this thread closes it from inside its message loop.
-        Dim shown As String = ""
-        Dim t As New Windows.Forms.Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim w = Windows.Forms.Application.OpenForms.OfType(Of Windows.Forms.Form).FirstOrDefault(Function(m) m.Modal)
-                               If w IsNot Nothing Then shown = w.Text : w.Close()
-                           End Sub
-        t.Start()
+        Dim shown As New List(Of String), t = Answering("", shown)
         SchoolName = ""
         fe.mnuSave_Click(Nothing, EventArgs.Empty)
         t.Stop()
-        Assert.Equal("Alert", shown)
+        Assert.Equal({"Alert"}, shown.ToArray)
         Assert.False(IO.File.Exists(file))
         Assert.True(DirtyFlag)
     End Sub

@@ -46,28 +46,6 @@ Public Class FrontEndTests
         AssertEveryPartFilled((From c In f.tvwMenu.Nodes.Cast(Of TreeNode) From a In c.Nodes.Cast(Of TreeNode) From t In a.Nodes.Cast(Of TreeNode) From l In t.Nodes.Cast(Of TreeNode) Select tag = CStr(l.Tag)), 4)
     End Sub
 
-    ''' <summary>
-    ''' Starts a timer that answers the modal windows as they open: into one with a text box it types
-    ''' the key and clicks OK, and any other it closes. Each window's title is added to shown.
-    ''' </summary>
-    Private Shared Function Answering(ByVal key As String, ByVal shown As List(Of String)) As Timer
-        Answering = New Timer With {.Interval = 200}
-        AddHandler Answering.Tick, Sub()
-                                       Dim w = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(m) m.Modal)
-                                       If w Is Nothing Then Exit Sub
-                                       shown.Add(w.Text)
-                                       Dim box = AllControls(w).OfType(Of TextBox).FirstOrDefault
-                                       If box Is Nothing Then w.Close() : Exit Sub
-                                       box.Text = key
-                                       AllControls(w).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
-                                   End Sub
-        Answering.Start()
-    End Function
-
-    Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
-    End Function
-
     <Fact>
     Public Sub RegisterRefusesAKeyAndStaysDemonstration()
         Dim shown As New List(Of String), t = Answering("ABCD-1234", shown)
@@ -97,7 +75,8 @@ Public Class FrontEndTests
             If IO.File.Exists(opened) Then Exit For
             Threading.Thread.Sleep(100)
         Next
-        Assert.EndsWith("/MATHSprint instructions.pdf", IO.File.ReadAllText(opened))
-        Assert.True(IO.File.Exists(IO.File.ReadAllText(opened)))
+        Dim path = IO.File.ReadAllText(opened)
+        Assert.EndsWith("/MATHSprint instructions.pdf", path)
+        Assert.True(IO.File.Exists(path))
     End Sub
 End Class

@@ -44,4 +44,26 @@ Friend Module Harness
         Next
         Assert.True(failed.Count = 0, String.Join(vbLf, failed))
     End Sub
+
+    ''' <summary>
+    ''' Starts a timer that answers the modal windows as they open: into one with a text box it types
+    ''' the key and clicks OK, and any other it closes. Each window's title is added to shown.
+    ''' </summary>
+    Function Answering(ByVal key As String, ByVal shown As List(Of String)) As Windows.Forms.Timer
+        Answering = New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler Answering.Tick, Sub()
+                                       Dim w = Windows.Forms.Application.OpenForms.OfType(Of Windows.Forms.Form).FirstOrDefault(Function(m) m.Modal)
+                                       If w Is Nothing Then Exit Sub
+                                       shown.Add(w.Text)
+                                       Dim box = AllControls(w).OfType(Of Windows.Forms.TextBox).FirstOrDefault
+                                       If box Is Nothing Then w.Close() : Exit Sub
+                                       box.Text = key
+                                       AllControls(w).OfType(Of Windows.Forms.Button).First(Function(b) b.Text = "OK").PerformClick()
+                                   End Sub
+        Answering.Start()
+    End Function
+
+    Function AllControls(ByVal c As Windows.Forms.Control) As IEnumerable(Of Windows.Forms.Control)
+        Return c.Controls.Cast(Of Windows.Forms.Control).SelectMany(Function(k) {k}.Concat(AllControls(k)))
+    End Function
 End Module
