@@ -204,7 +204,7 @@ Module compalgebra
         appendproduct(newobj, obj1, index1)
         appendproduct(newobj, obj2, index2)
         ' Element 0 becomes "prd1". Tests using Like "prd*" still match it, but exact comparisons
-        ' with "prd", as in evaluate and in the sum display, do not.
+        ' with "prd", as in the sum display, do not.
         newobj(0) &= "1"
         Return newobj
 
@@ -379,10 +379,11 @@ Module compalgebra
                 ' every lower power down to the constant, as caQ and caL build them. A quadratic
                 ' needs elements 3 and 4 present.
                 a = p2(i)(0)(2)(0) : deg = p2(i)(0)(2)(1) 'leading coeff and its index
-                ' Only a message is shown. A factor of degree 3 or more then matches neither
-                ' branch below, so it does not reach the result.
+                ' A factor of degree 3 or more matches neither branch below, so after the message
+                ' it is kept whole: a row of type 3 holds its place in p2.
                 If deg > 2 Then
                     MsgBox("Polynomial factorise error - can't do cubics and above")
+                    grid(index, 0) = "3:" & i : grid(index, 1) = p2(i)(1) : grid(index, 2) = i : index += 1
                 End If
 
                 'Quadratic
@@ -515,6 +516,8 @@ Module compalgebra
                         elem = caQ(var, grid(i, 4), grid(i, 3), grid(i, 2))
                         appendproduct(p1, elem, grid(i, 1))
                     End If
+                    'Cubic and above, kept whole
+                    If j = 3 Then appendproduct(p1, p2(Val(grid(i, 2)))(0), grid(i, 1))
                 End If
             Next
             ' The grid has 31 rows, so at most 29 distinct factors can be gathered besides the
@@ -1015,9 +1018,10 @@ Module compalgebra
 
         ' Scanning from the highest slot drops leading zero coefficients. Once the first non-zero
         ' slot is found, every slot that was set is kept, including zeros, so the term list stays
-        ' dense below the leading term.
+        ' dense below the leading term. Keeping starts at the constant (slot 50) at the latest, so
+        ' terms that all cancel leave the constant 0.
         For i = 100 To 0 Step -1
-            If Val(pterms(i)) <> 0 Or i = 0 Then started = True
+            If Val(pterms(i)) <> 0 Or i = 50 Then started = True
             ' The slot number is turned back into the index by subtracting 50, matching the offset
             ' used when filling.
             If started And Not pterms(i) Is Nothing Then appendpolyterm(newpoly, pterms(i), i - 50)
@@ -1062,7 +1066,7 @@ Module compalgebra
         initpoly(newpoly, var)
         started = False
         For i = 100 To 0 Step -1
-            If Val(pterms(i)) <> 0 Or i = 0 Then started = True
+            If Val(pterms(i)) <> 0 Or i = 50 Then started = True
             If started And Not pterms(i) Is Nothing Then appendpolyterm(newpoly, pterms(i), i - 50)
         Next
 
@@ -2178,9 +2182,8 @@ Module compalgebra
             End If
         End If
         ' Products and sums build display text rather than a number, following the same bracket
-        ' and zero rules as display. Only an element 0 of exactly "prd" is handled, so the "prd1"
-        ' form from caPrd gives no product text here.
-        If p(0) = "prd" Then
+        ' and zero rules as display. Both "prd" and the "prd1" form from caPrd are products.
+        If p(0) Like "prd*" Then
             monicflag = True
             flag1 = True
             flag2 = True

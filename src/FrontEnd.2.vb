@@ -185,6 +185,9 @@ Partial Friend Class FrontEnd
                     .Items.RemoveAt(j)
                 Next j
             End If
+            ' A row that cannot be read, such as one with a single field or an id of a node
+            ' near the root, ends the open as a bad header does, and the file is let go.
+            Try
             While Not fileReader.EndOfData
                 item = fileReader.ReadFields()
                 qid = item(0).ToString
@@ -225,14 +228,20 @@ Partial Friend Class FrontEnd
                             .Items(j).Tag = nodA.Tag
                             MsgBox(String.Format("Question {1} [{0}] is outdated and has been modified; please check your worksheet and re-save.", nodA.Parent.Text + " - " + nodA.Text, j + 1), MsgBoxStyle.Exclamation, AppName)
                         Else 'not there anymore so just ignore
-                            MsgBox(String.Format("Question {1} [{0}] is outdated and has been deleted; please check your worksheet and re-save.", qid, j + 1), MsgBoxStyle.Exclamation, AppName)
+                            MsgBox(String.Format("Question {1} [{0}] is outdated and has been deleted; please check your worksheet and re-save.", qid, .Items.Count + 1), MsgBoxStyle.Exclamation, AppName)
                         End If
                     Else 'no longer exists at all
-                        MsgBox(String.Format("Question {1} [{0}] is outdated and has been deleted; please check your worksheet and re-save.", qid, j + 1), MsgBoxStyle.Exclamation, AppName)
+                        MsgBox(String.Format("Question {1} [{0}] is outdated and has been deleted; please check your worksheet and re-save.", qid, .Items.Count + 1), MsgBoxStyle.Exclamation, AppName)
                     End If
                 End If
             End While
-            fileReader.Close()
+            Catch
+                MsgBox("Error opening file", MsgBoxStyle.Exclamation, "Warning")
+                SavefilenameFlag = False
+                Exit Sub
+            Finally
+                fileReader.Close()
+            End Try
         End With
 
         Savefilename = cdlFileIOOpen.FileName

@@ -193,7 +193,7 @@ Partial Friend Class FrontEnd
 
         For Each n As TreeNode In col
             ' t is a Like pattern matched against lower-case text, so the caller must lower-case
-            ' it too; ?, # and [ in it act as pattern characters.
+            ' it too, and enclose in brackets each [, ?, # and * that is to match itself.
             If LCase(n.Text) Like t Then
                 n.EnsureVisible()
                 n.BackColor = Color.Yellow
@@ -213,7 +213,7 @@ Partial Friend Class FrontEnd
         ' highlighted.
         tvwMenu.CollapseAll()
         RecurseNodesRegular(tvwMenu.Nodes)
-        RecurseNodesFindText(tvwMenu.Nodes, "*" & LCase(t) & "*")
+        RecurseNodesFindText(tvwMenu.Nodes, "*" & System.Text.RegularExpressions.Regex.Replace(LCase(t), "[[?#*]", "[$0]") & "*")
 
     End Sub
 
@@ -222,7 +222,9 @@ Partial Friend Class FrontEnd
         Dim helpfile As String
         helpfile = AppPath & "\" & AppName & " instructions.pdf"
         Try
-            ' Opens the PDF with whatever program is registered for that file type.
+            ' Opens the PDF with whatever program is registered for that file type. Shell starts
+            ' it whether or not the file is there, so a missing file is raised here.
+            If Not IO.File.Exists(helpfile) Then Throw New IO.FileNotFoundException(helpfile)
             Shell("rundll32.exe url.dll,FileProtocolHandler " & helpfile, AppWinStyle.MaximizedFocus)
         Catch
             MsgBox("Help file is missing or damaged!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Error")

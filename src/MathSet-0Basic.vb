@@ -201,7 +201,8 @@ Partial Module MathSet
                     End With
                     offset = rand(8, 15, "")
                 End If
-                gp = DoBlankGrid(gt)
+                ' b is cleared so the blank grid holds no drawing left by an earlier part.
+                gp = DoBlankGrid(gt) : b = ""
 
                 sa = tt.sidea : sb = tt.sideb : sc = tt.sidec
 

@@ -111,9 +111,11 @@ Partial Module MathSet
                 v = "ran1-10"
                 qindex = GD1(v)
                 ' Only qindex above 5 builds a valid form. Values 1 to 5 each break one rule, so
-                ' the share of True answers depends on the range of qindex.
+                ' the share of True answers depends on the range of qindex. The ranges for 1, 3 and
+                ' above 5 stop short of the next whole number, so rounding never lifts 0.96 to 1 or
+                ' 9.96 to 10, nor makes a fractional exponent whole.
                 If qindex = 1 Then ' 0-1e100
-                    q(qq, n) = CStr(Math.Round(RandomClass.NextDouble * 0.9 + 0.1, Ran(1, 4))) & "<#times>10<" & Ran(-100, 100) & ">"
+                    q(qq, n) = CStr(Math.Round(RandomClass.NextDouble * 0.8 + 0.1, Ran(1, 4))) & "<#times>10<" & Ran(-100, 100) & ">"
                     an(qq, n) = "False"
                 End If
                 If qindex = 2 Then ' 10-99e
@@ -121,7 +123,7 @@ Partial Module MathSet
                     an(qq, n) = "False"
                 End If
                 If qindex = 3 Then ' non-integer exponent
-                    q(qq, n) = CStr(Math.Round(RandomClass.NextDouble * 9 + 1, Ran(0, 4))) & "<#times>10<" & Ran(-100, 100) + Math.Round(RandomClass.NextDouble * 0.9 + 0.1, Ran(1, 3)) & ">"
+                    q(qq, n) = CStr(Math.Round(RandomClass.NextDouble * 9 + 1, Ran(0, 4))) & "<#times>10<" & Ran(-100, 100) + Math.Round(RandomClass.NextDouble * 0.8 + 0.1, Ran(1, 3)) & ">"
                     an(qq, n) = "False"
                 End If
                 If qindex = 4 Then ' with non ^ 10 exponent
@@ -133,7 +135,7 @@ Partial Module MathSet
                     an(qq, n) = "False"
                 End If
                 If qindex > 5 Then
-                    q(qq, n) = CStr(Math.Round(RandomClass.NextDouble * 9 + 1, Ran(0, 4))) & "<#times>10<" & Ran(-100, 100) & ">"
+                    q(qq, n) = CStr(Math.Round(RandomClass.NextDouble * 8 + 1, Ran(0, 4))) & "<#times>10<" & Ran(-100, 100) & ">"
                     an(qq, n) = "True"
                 End If
                 q(qq, n) = q(qq, n) & AnsSpace(mpAnswerOptions.mpMediumAnswer, False)

@@ -189,11 +189,14 @@ Partial Module MathSet
                     ' a bracket.
                     ev = eo - evv : ev2 = coef - evv
                     If ev = 0 Or ev2 = 0 Then ev = 2 * eo - evv : ev2 = 2 * coef - evv
+                    ' When evv = eo = 2coef the doubled offset is zero as well; tripling avoids it.
+                    If ev2 = 0 Then ev = 3 * eo - evv : ev2 = 3 * coef - evv
                 Else
                     ' Same identity with the offsets negated: coef(s - eo - evv) = eo(s - coef -
                     ' evv).
                     ev = -eo - evv : ev2 = -coef - evv
                     If ev = 0 Or ev2 = 0 Then ev = -2 * eo - evv : ev2 = -2 * coef - evv
+                    If ev2 = 0 Then ev = -3 * eo - evv : ev2 = -3 * coef - evv
                 End If
 
                 mine = T1(coef, "(" & s & T2(ev, "") & ")")
@@ -258,9 +261,12 @@ Partial Module MathSet
                 If wr Mod 2 = 1 Then
                     ev = eo - evv : ev2 = coef - evv
                     If ev = 0 Or ev2 = 0 Then ev = 2 * eo - evv : ev2 = 2 * coef - evv
+                    ' When evv = eo = 2coef the doubled offset is zero as well; tripling avoids it.
+                    If ev2 = 0 Then ev = 3 * eo - evv : ev2 = 3 * coef - evv
                 Else
                     ev = -eo - evv : ev2 = -coef - evv
                     If ev = 0 Or ev2 = 0 Then ev = -2 * eo - evv : ev2 = -2 * coef - evv
+                    If ev2 = 0 Then ev = -3 * eo - evv : ev2 = -3 * coef - evv
                 End If
 
                 If wr.Between(53, 54) Then
@@ -268,7 +274,8 @@ Partial Module MathSet
                     other = FractBig(s & T2(ev2, ""), coef)
                 Else
                     ' eo/(s + ev) = coef/(s + ev2) cross-multiplies to (eo - coef)s = (eo -
-                    ' coef)evv. At the solution, s + ev equals eo, -eo, or twice one of them.
+                    ' coef)evv. At the solution, s + ev equals eo, -eo, or twice or three times one
+                    ' of them.
                     mine = FractBig(eo, s & T2(ev, ""))
                     other = FractBig(coef, s & T2(ev2, ""))
                 End If

@@ -20,9 +20,10 @@ Partial Module MathSet
 
             If w9.Between(11, 14) Then
                 GD2("simeqnpair", b, c)
+                ' Exactly one coefficient is shared, so the same pair drawn twice is drawn again.
                 Do
                     GD2("simeqnpair", d, e)
-                Loop Until d = b Or e = c
+                Loop Until d = b Xor e = c
 
                 ' On even rows the shared coefficient gets the opposite sign, so the equations are
                 ' added rather than subtracted. When the x coefficient was shared, the columns are

@@ -297,8 +297,9 @@ Partial Module MathSet
                         u = Ran(10, 100)
                         ' The shown side is truncated to a whole number, so the angle is
                         ' recomputed from u and ta and is usually not t. For example, 32.14 is
-                        ' shown as 32, and the answer is the angle that fits 32 and 50.
-                        ta = Int(trigit(t, u, part))
+                        ' shown as 32, and the answer is the angle that fits 32 and 50. A side under
+                        ' 1 is shown as 1, not 0.
+                        ta = Math.Max(1, Int(trigit(t, u, part)))
                         txtAng = DpRound(invtrigit(u, ta, part), 1)
                         ' Replace t with the recomputed angle, so the A-or-B placement test below
                         ' uses the angle the answer gives.

@@ -184,8 +184,8 @@ Partial Module MathSet
                     f = FractAdd(f, f1) 'accumulate answer
                     an(qq, s) = "<x> = " & NumericExtensions.f(a1)
                     ' For an index of 3 or -1 the gradient depends only on <x>^2, so -a1 gives the
-                    ' same gradient as a1.
-                    If r2 = 3 Or r2 = -1 Then an(qq, s) = an(qq, s) & ", <x> = " & NumericExtensions.f(-a1)
+                    ' same gradient as a1, a second solution unless a1 is 0.
+                    If (r2 = 3 Or r2 = -1) And a1 <> 0 Then an(qq, s) = an(qq, s) & ", <x> = " & NumericExtensions.f(-a1)
                 End If
 
                 If a < 3 And GD1("50-50b") = 1 And wr > 42 Then  'add a constant

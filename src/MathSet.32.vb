@@ -230,7 +230,7 @@ Partial Module MathSet
                         End If
                         dm = DpRound(xv, 4)
                         pm1 = "1-tailed test at " & lvl & "% level, <n> = " & n1 & ": critical region is <r> <#greaterequal> " & dm
-                        w = "H<_>0<\_>: <#rho> = 0   and   H<_>1<\_>: <#rho> <#greaterequal> 0."
+                        w = "H<_>0<\_>: <#rho> = 0   and   H<_>1<\_>: <#rho> <#greater> 0."
                     Case 2
                         GD4("CorrelPairs-", pt1, pt2, pn1, pn2)
                         t = "negative correlation"
@@ -245,7 +245,7 @@ Partial Module MathSet
                         ansv = -ansv
                         dm = DpRound(-xv, 4)
                         pm1 = "1-tailed test at " & lvl & "% level, <n> = " & n1 & ": critical region is <r> <#lessequal> " & dm
-                        w = "H<_>0<\_>: <#rho> = 0   and   H<_>1<\_>: <#rho> <#lessequal> 0."
+                        w = "H<_>0<\_>: <#rho> = 0   and   H<_>1<\_>: <#rho> <#less> 0."
                     Case 3
                         GD4("CorrelPairs0", pt1, pt2, pn1, pn2)
                         t = "correlation"

@@ -89,11 +89,12 @@ Partial Module MathSet
                         ix = -1
                         ' A variable takes a row's value only when its column holds a single 1 and
                         ' zeros elsewhere, objective row included. Any other nonzero pattern
-                        ' reports it as 0.
+                        ' reports it as 0. Equals compares with the -1 marker without converting the
+                        ' fraction text to a number.
                         For j = 1 To no_constraints + 1
                             jp = value(1, j)
                             If jp <> 0 Then
-                                If jp = 1 And ix = -1 Then
+                                If jp = 1 And Equals(ix, -1) Then
                                     ix = FractDisplayMS(fractio(conv(no_vars + 1, j)))
                                 Else
                                     ix = 0
@@ -105,7 +106,7 @@ Partial Module MathSet
                         For j = 1 To no_constraints + 1
                             jp = value(2, j)
                             If jp <> 0 Then
-                                If jp = 1 And iy = -1 Then
+                                If jp = 1 And Equals(iy, -1) Then
                                     iy = FractDisplayMS(fractio(conv(no_vars + 1, j)))
                                 Else
                                     iy = 0
@@ -118,7 +119,7 @@ Partial Module MathSet
                             For j = 1 To no_constraints + 1
                                 jp = value(3, j)
                                 If jp <> 0 Then
-                                    If jp = 1 And iz = -1 Then
+                                    If jp = 1 And Equals(iz, -1) Then
                                         iz = FractDisplayMS(fractio(conv(no_vars + 1, j)))
                                     Else
                                         iz = 0

@@ -458,7 +458,7 @@ Partial Module MathSet
                     Case 2
                         '(A-B)/(C+D)
                         'ANSWER
-                        If wr = 3 And i4 > i3 Then Swap(i3, i4)
+                        If wr = 11 And i4 > i3 Then Swap(i3, i4)
                         q(qq, counter) = FractBig(num(i3) + minus + num(i4), num(i5) + plus + num(i6))
                         an(qq, counter) = FractBig(f(i3 - i4), f(i5 + i6)) + Eq + SfRound(CDbl((i3 - i4) / (i5 + i6)), 10)
                     Case 3
@@ -473,7 +473,7 @@ Partial Module MathSet
                     Case 5
                         '(A-B)/(C*D)
                         'ANSWER
-                        If wr = 3 And i4 > i3 Then Swap(i3, i4)
+                        If wr = 11 And i4 > i3 Then Swap(i3, i4)
                         q(qq, counter) = FractBig(num(i3) + minus + num(i4), num(i5) + " <#times> " + num(i6))
                         an(qq, counter) = FractBig(f(i3 - i4), f(i5 * i6)) + Eq + SfRound(CDbl((i3 - i4) / (i5 * i6)), 10)
                 End Select

@@ -310,7 +310,6 @@ Module ModAlgebra
         ' and e.
         f2 = rand(2, 10)
 
-        pos = True
         If pos = True Then
             a = Math.Abs(a)
         End If

@@ -192,8 +192,8 @@ Module ModGeometry
         xab = 0.5 * (t.xA + t.xB) : yab = 0.5 * (t.yA + t.yB)
         xbc = 0.5 * (t.xB + t.xC) : ybc = 0.5 * (t.yB + t.yC)
         xca = 0.5 * (t.xC + t.xA) : yca = 0.5 * (t.yC + t.yA)
-        gr.xmin = min(min(t.xA, min(t.xB, t.xC)), min(xab - 1, min(xbc - 1, xca - 1)))
-        gr.ymin = min(min(t.yA, min(t.yB, t.yC)), min(yab - 1, min(ybc - 1, yca - 1)))
+        gr.xmin = min(min(t.xA, min(t.xB, t.xC)) - 1, min(xab - 1, min(xbc - 1, xca - 1)))
+        gr.ymin = min(min(t.yA, min(t.yB, t.yC)) - 1, min(yab - 1, min(ybc - 1, yca - 1)))
         gr.xmax = max(max(t.xA, max(t.xB, t.xC)) + 1, max(xab + 1, max(xbc + 1, xca + 1)))
         gr.ymax = max(max(t.yA, max(t.yB, t.yC)) + 1, max(yab + 1, max(ybc + 1, yca + 1)))
         If gr.xmax - gr.xmin < gr.ymax - gr.ymin And Flipit Then 'bounds are portrait. Rotate coordinates and grid so that it is landscape

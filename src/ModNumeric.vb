@@ -26,7 +26,7 @@ Module ModNumeric
         If x = 0 Then Return "0"
         ss = ""
         If x < 0 Then ss = "<#minus>"
-        d = CInt(Int(Math.Log(Math.Abs(x) + 1.0E-40, 10))) 'adding this to prevent an error occurring in the case of 1e-32 or whatever
+        d = CInt(Int(Math.Log10(Math.Abs(x) + 1.0E-40))) 'adding this to prevent an error occurring in the case of 1e-32 or whatever
         s = Replace(Trim(Math.Abs(x).ToString("F20")), MathSet.DecimalSeparator, "") + "000000000000000000000"
         Do While Left(s, 1) = "0"
             s = Mid(s, 2)
@@ -97,12 +97,12 @@ Module ModNumeric
         If c > d Then d = c
         Return d
     End Function
-    Public Function Ran(ByRef a As Integer, ByRef b As Integer) As Integer
+    Public Function Ran(ByVal a As Integer, ByVal b As Integer) As Integer
         If a > b Then Swap(a, b)
         ' Random.Next excludes its upper bound, hence b + 1, so both a and b can be returned.
         Return MathSet.RandomClass.Next(a, b + 1)
     End Function
-    Public Function RanX(ByRef a As Integer, ByRef b As Integer, Optional ByRef c As Integer = 0) As Integer
+    Public Function RanX(ByVal a As Integer, ByVal b As Integer, Optional ByRef c As Integer = 0) As Integer
         If a > b Then Swap(a, b)
         Dim x As Integer
         If a <= c And b >= c Then
@@ -377,7 +377,7 @@ Module ModNumeric
     End Function
     Public Function StdFormConvTo(ByRef a As Double) As StdForm
         ' a must be positive, because the exponent comes from its base-10 logarithm.
-        Dim s As String, exp As Integer = CInt(Int(Math.Log(a, 10)))
+        Dim s As String, exp As Integer = CInt(Int(Math.Log10(a)))
         StdFormConvTo.exponent = exp
         s = CStr(a * 10 ^ (0 - exp))
         ' Drops the second character of s, so there must be one digit before the separator. For

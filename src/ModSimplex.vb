@@ -119,14 +119,15 @@ Module ModSimplex
         Dim ans As Double
         Dim minrow As Integer = -1
         For x As Integer = 1 To no_constraints
-            If value(pivcol, x) <> 0 Then
+            If value(pivcol, x) > 0 Then
                 ans = value(no_vars + 1, x) / value(pivcol, x)
             Else
                 ans = BIGNUM
             End If
 
-            ' A zero pivot entry gets BIGNUM, which never passes the strict test, and negative
-            ' ratios are skipped, so minrow stays -1 when no row limits the entering variable.
+            ' A zero or negative pivot entry gets BIGNUM, which never passes the strict test, and
+            ' negative ratios are skipped, so minrow stays -1 when no row limits the entering
+            ' variable.
             If (ans < min) And (ans >= 0) Then
                 min = ans
                 minrow = x

@@ -101,7 +101,7 @@ Module NumericExtensions
     Public Function IsPerfectSquare(ByVal a As Long) As Boolean
         ' Truncates the root and squares it back: 50 gives 7, and 49 ≠ 50, so the result is False.
         If a < 0 Then Return False
-        Dim sqt As Integer = Int(Math.Sqrt(a))
+        Dim sqt As Long = Int(Math.Sqrt(a))
         Return (sqt * sqt = a)
     End Function
 
@@ -240,7 +240,7 @@ Module NumericExtensions
     <Extension()>
     Public Function Sum(ByVal a() As Double) As Double
         'Returns the sum of the data
-        Dim i, j As Integer
+        Dim j As Integer, i As Double
         Dim k As Double
         j = 0
         k = 0
@@ -270,7 +270,7 @@ Module NumericExtensions
     <Extension()>
     Public Function SumSq(ByVal a() As Double) As Double
         'Returns the sum of the squares of the data
-        Dim i, j As Integer
+        Dim j As Integer, i As Double
         Dim k As Double
         j = 0
         k = 0
@@ -297,7 +297,7 @@ Module NumericExtensions
     <Extension()>
     Public Function Mean(ByVal a() As Double) As Double
         'Returns the mean of the data
-        Dim j, k As Integer
+        Dim j As Integer, k As Double
         Dim m As Double
         j = 0
         m = 0
@@ -326,7 +326,7 @@ Module NumericExtensions
     Public Function Variance(ByVal a() As Double) As Double
         ' Population variance: the mean of the squares minus the square of the mean, dividing by
         ' the count, not count − 1. For {2, 4, 6} this is 56/3 − 4² ≈ 2.667.
-        Dim i, j As Integer
+        Dim j As Integer, i As Double
         Dim m, n, o, k As Double
         j = 0 : m = 0 : n = 0
         For Each i In a
@@ -1592,7 +1592,7 @@ Module NumericExtensions
 
         If indx = 0 Then
             If Positive1 = True Then
-                T = coeff
+                T = " <#plus> " & coeff
             Else
                 T = " <#minus> " & coeff
             End If
@@ -1605,7 +1605,7 @@ Module NumericExtensions
                 T = " <#minus> " & coeff & base & ix(indx)
             End If
         End If
-        If coeff = "0" Then T = "0"
+        If coeff = "0" Then T = ""
         Return T
     End Function
 
@@ -1798,7 +1798,7 @@ Module NumericExtensions
         Dim ans As Integer = 0
         ' The Do loop runs at least once, so 0 gives 0; 472 gives 4 + 7 + 2 = 13.
         Do
-            ans += n Mod 10 : n = Int(n / 10)
+            ans += n Mod 10 : n = n \ 10
         Loop Until n = 0
         Return ans
     End Function
@@ -1808,7 +1808,7 @@ Module NumericExtensions
         ' Adds digits with alternating signs, starting from the units digit: 918 gives 8 − 1 + 9 =
         ' 16. A number is divisible by 11 exactly when this sum is.
         Do
-            ans += (n Mod 10 * p) : n = Int(n / 10) : p = -p
+            ans += (n Mod 10 * p) : n = n \ 10 : p = -p
         Loop Until n = 0
         Return Math.Abs(ans)
     End Function

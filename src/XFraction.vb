@@ -304,7 +304,8 @@ Public Class XFraction
         f4 = New XFraction(f1.n / hcf1, f1.d / hcf2)
         f5 = New XFraction(f2.d / hcf2, f2.n / hcf1)
         t = CLng((f1.d * f2.n) / f3.d)
-        If t = 1 Then
+        ' t is -1 when dividing by a negative fraction leaves nothing to cancel.
+        If Math.Abs(t) = 1 Then
             Return f1.ToString + " <#divide> " + f2.ToString + " = " + f1.ToString + " <#times> " + f2.Flip.ToString + " = " + f3.ToString + If(f3.IsTopHeavy, " = " + f3.ToString(True), "")
         Else
             Return f1.ToString + " <#divide> " + f2.ToString + " = " + f1.ToString + " <#times> " + f2.Flip.ToString + " = " + f4.ToString + " <#times> " + f5.ToString + " = " + f3.ToString + If(f3.IsTopHeavy, " = " + f3.ToString(True), "")
