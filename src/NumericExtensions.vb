@@ -1808,7 +1808,7 @@ Module NumericExtensions
         ' Adds digits with alternating signs, starting from the units digit: 918 gives 8 − 1 + 9 =
         ' 16. A number is divisible by 11 exactly when this sum is.
         Do
-            ans += (n Mod 10 * p) : n = n \ 10 : p = -p
+            ans += (n Mod 10) * p : n = n \ 10 : p = -p
         Loop Until n = 0
         Return Math.Abs(ans)
     End Function

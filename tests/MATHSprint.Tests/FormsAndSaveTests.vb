@@ -110,6 +110,22 @@ Public Class FormsAndSaveTests
     End Sub
 
     <Fact>
+    Public Sub OpenWarnsOfARowItCannotReadAndLetsTheFileGo()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".msw")
+        IO.File.WriteAllText(file, "Title,Sheet" & vbCrLf & "End,0" & vbCrLf & "tables.7" & vbCrLf)
+        Dim fe As New FrontEnd
+        DirtyFlag = False
+        Dim shown As New List(Of String), t = Answering(file, shown)
+        fe.mnuOpen_Click(Nothing, EventArgs.Empty)
+        t.Stop()
+        Assert.Equal({"Open", "Warning"}, shown.ToArray)
+        Assert.False(SavefilenameFlag)
+        Using s As New IO.FileStream(file, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
     Public Sub SaveInDemonstrationVersionWritesNothing()
         Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".msp")
         Dim fe = Sheet(file, "tables.7")

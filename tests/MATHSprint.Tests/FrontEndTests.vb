@@ -47,6 +47,21 @@ Public Class FrontEndTests
     End Sub
 
     <Fact>
+    Public Sub FindTakesPatternCharactersAsText()
+        For Each word In {"?", "["}
+            Dim shown As New List(Of String), t = Answering(word, shown)
+            f.mnuFindTopic_Click(Nothing, EventArgs.Empty)
+            t.Stop()
+            Dim nodes = AllNodes(f.tvwMenu.Nodes).ToList
+            Assert.Equal(nodes.Where(Function(n) n.Text.Contains(word)).Count, nodes.Where(Function(n) n.BackColor = Drawing.Color.Yellow).Count)
+        Next
+    End Sub
+
+    Private Shared Function AllNodes(ByVal c As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return c.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
+
+    <Fact>
     Public Sub RegisterRefusesAKeyAndStaysDemonstration()
         Dim shown As New List(Of String), t = Answering("ABCD-1234", shown)
         f.mnuRegisterMP_Click(Nothing, EventArgs.Empty)

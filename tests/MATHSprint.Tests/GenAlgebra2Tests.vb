@@ -50,6 +50,20 @@ Public Class GenAlgebra2Tests
     End Sub
 
     <Fact>
+    Public Sub EqualFractionsSubtractToZeroAndCubicFactorsStay()
+        Dim f1 = New compalgebra.PolyRat(caPow(caC("<x>", 1)), caPow(caL("<x>", 1, 2)))
+        Dim f2 = New compalgebra.PolyRat(caPow(caC("<x>", 1)), caPow(caL("<x>", 1, 2)))
+        Dim f3 = PolyRatSubtract(f1, f2)
+        Assert.EndsWith(" = 0", PolyRatSubtractWorking(f1, f2, f3))
+        ' The factoriser names the cubic it cannot split in a modal notice, closed here.
+        Dim shown As New List(Of String), t = Answering("", shown)
+        Dim p = PolyFactorise(caPrd(caCubic("<x>", 2, 0, 0, 4), caL("<x>", 1, 1)))
+        t.Stop()
+        Assert.Single(shown)
+        Assert.Equal("2(<x><^>3<\^> <#plus> 2)(<x> <#plus> 1)", display(p))
+    End Sub
+
+    <Fact>
     Public Sub FactorTheoremFindsTheUnknownCoefficient()
         Pool("+-ran1-5", "2", "-3", "1")
         Pool("ran0-2:poly", "1")

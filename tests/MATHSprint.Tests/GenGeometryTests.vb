@@ -36,6 +36,16 @@ Public Class GenGeometryTests
     End Sub
 
     <Fact>
+    Public Sub ConstructTriangleGridIsBlank()
+        ' Four parts of two codes always put a triangle (51) straight after a bisector (11).
+        Reset(1)
+        Gen("construct.11/51", 4)
+        For p = 1 To 4
+            If Not q(1, p).StartsWith("Perpendicular") Then Assert.Matches("<cr><gg:[^>]*>W`0\.01`<\\gg>$", q(1, p))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub VectorAVectorProduct()
         Reset(1)
         Pool("ran-5-5:vecA", "1", "2", "3") : Pool("ran-5-5:vecB", "4", "5", "6")

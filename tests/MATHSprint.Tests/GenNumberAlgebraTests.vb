@@ -1,6 +1,6 @@
 ''' <summary>
-''' The generators bounds, expand1, proportion, sequence and functions through qgen; the rule
-''' tests set the pools that each answer is computed from.
+''' The generators bounds, expand1, proportion, sequence and functions, and standardform, factors
+''' and simeqn, through qgen; the rule tests set the pools that each answer is computed from.
 ''' </summary>
 Public Class GenNumberAlgebraTests
     Public Sub New()
@@ -81,5 +81,43 @@ Public Class GenNumberAlgebraTests
         Pool("+-ran1-5", "-3")
         Gen("functions.13")
         Assert.Equal("fg(<#minus>3) = f(9) = 25; gf(<#minus>3) = g(<#minus>11) = 121", an(1, 1))
+        Pool("+-pair2-10", "-3/2")
+        Pool("ran1-8:fnrange", "4")
+        Gen("functions.21")
+        Assert.StartsWith("f(<x>) = <#minus>3<x><2>", q(1, 1))
+        Assert.Equal("f(<x>) <#lessequal> 0", an(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub StandardFormKeyMatchesTheNumberShown()
+        For seed = 1 To 20
+            Reset(seed)
+            Gen("standardform.1", 26)
+            For p = 1 To 26
+                Dim m = Text.RegularExpressions.Regex.Match(q(1, p), "^([0-9.]+)<#times>10<-?[0-9]+>$")
+                Dim valid = m.Success AndAlso Val(m.Groups(1).Value) >= 1 And Val(m.Groups(1).Value) < 10
+                Assert.True(an(1, p) = If(valid, "True", "False"), q(1, p) & " keyed " & an(1, p))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub FactorsElevenTestShowsTheAlternatingDigitSum()
+        Pool("+-b", "1")
+        Gen("factors.20")
+        Dim m = Text.RegularExpressions.Regex.Match(an(1, 1), "^([0-9]+) is divisible by 11: alternating digit sum ([0-9]+) is a multiple of 11\.$")
+        Assert.True(m.Success, an(1, 1))
+        Assert.Equal(0L, CLng(m.Groups(1).Value) Mod 11)
+        Assert.Equal(0, CInt(m.Groups(2).Value) Mod 11)
+    End Sub
+
+    <Fact>
+    Public Sub SimultaneousEquationsShareOneCoefficientOnly()
+        Pool("simeqnpair", "2/3", "2/3", "2/5")
+        Pool("pair1-10", "1/2")
+        Pool("tx", "x", "y")
+        Gen("simeqn.11")
+        Assert.StartsWith("<Ar(>2<x> <#plus> 3<y><A\>2<x> <#plus> 5<y><A)><Ac(> = <A\> = <A)><Al(>8<A\>12<A)>", q(1, 1))
+        Assert.Equal("<x> = 1, <y> = 2", an(1, 1))
     End Sub
 End Class

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The S1 and D1 generators (ST_binomial, ST_locspread, ST_normal, d1sorting, d1LP) through qgen,
-''' and the rule each answer is computed by.
+''' The S1 and D1 generators (ST_binomial, ST_locspread, ST_normal, d1sorting, d1LP, and
+''' ST_correlation and d1simplex) through qgen, and the rule each answer is computed by.
 ''' </summary>
 Public Class GenS1D1Tests
     Public Sub New()
@@ -60,6 +60,30 @@ Public Class GenS1D1Tests
         Gen("d1sorting.11")
         Assert.StartsWith("Pass 1: 1  <bb>2<nn>  5  4  8  3<cr>Pass 2: 1  2  5  4  3  <bb>8<nn><cr>", an(1, 1))
         Assert.EndsWith("Sorted list: 1  2  3  4  5  8", an(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub CorrelationTestAlternativeIsStrict()
+        Gen("ST_correlation.31")
+        Assert.StartsWith("H<_>0<\_>: <#rho> = 0   and   H<_>1<\_>: <#rho> <#greater> 0.<cr>", an(1, 1))
+        Gen("ST_correlation.32")
+        Assert.StartsWith("H<_>0<\_>: <#rho> = 0   and   H<_>1<\_>: <#rho> <#less> 0.<cr>", an(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub SimplexReadsTheOptimumAndPivotsOnPositiveEntries()
+        ' Seed 41 ends at a tableau whose x column holds a 1 above another nonzero entry.
+        Reset(41)
+        Gen("d1simplex.12")
+        Assert.Contains("Optimal solution:", an(1, 1))
+        ' A row with value 0 and a negative entry in the entering column limits nothing.
+        no_vars = 4 : no_constraints = 2 : pivcol = 1
+        fractio(conv(1, 1)).numer = -1 : fractio(conv(1, 1)).denom = 1
+        fractio(conv(5, 1)).numer = 0 : fractio(conv(5, 1)).denom = 1
+        fractio(conv(1, 2)).numer = 2 : fractio(conv(1, 2)).denom = 1
+        fractio(conv(5, 2)).numer = 4 : fractio(conv(5, 2)).denom = 1
+        SimpFindPivotRow()
+        Assert.Equal(2, pivrow)
     End Sub
 
     <Fact>

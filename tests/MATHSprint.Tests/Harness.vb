@@ -47,7 +47,8 @@ Friend Module Harness
 
     ''' <summary>
     ''' Starts a timer that answers the modal windows as they open: into one with a text box it types
-    ''' the key and clicks OK, and any other it closes. Each window's title is added to shown.
+    ''' the key and clicks OK, into a file dialog it types the key as the file name and clicks Open,
+    ''' and any other it closes. Each window's title is added to shown.
     ''' </summary>
     Function Answering(ByVal key As String, ByVal shown As List(Of String)) As Windows.Forms.Timer
         Answering = New Windows.Forms.Timer With {.Interval = 200}
@@ -56,6 +57,8 @@ Friend Module Harness
                                        If w Is Nothing Then Exit Sub
                                        shown.Add(w.Text)
                                        Dim box = AllControls(w).OfType(Of Windows.Forms.TextBox).FirstOrDefault
+                                       Dim open = AllControls(w).OfType(Of Windows.Forms.Button).FirstOrDefault(Function(b) b.Text = "Open")
+                                       If open IsNot Nothing Then AllControls(w).OfType(Of Windows.Forms.ComboBox).First(Function(c) c.GetType Is GetType(Windows.Forms.ComboBox) And c.DropDownStyle = Windows.Forms.ComboBoxStyle.DropDown).Text = key : open.PerformClick() : Exit Sub
                                        If box Is Nothing Then w.Close() : Exit Sub
                                        box.Text = key
                                        AllControls(w).OfType(Of Windows.Forms.Button).First(Function(b) b.Text = "OK").PerformClick()
