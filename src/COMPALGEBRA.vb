@@ -25,8 +25,8 @@ Module compalgebra
     ''' <summary>
     ''' The stream and formatter are shared by every PolyDeepCopy call.
     ''' </summary>
-    Private mmmm As New MemoryStream() 'For deepcopy
-    Private ffff As New BinaryFormatter() 'For deepcopy
+    Private stream As New MemoryStream() 'For deepcopy
+    Private formatter As New BinaryFormatter() 'For deepcopy
 
     Public Function caRat(ByRef obj1 As Object, ByRef obj2 As Object) As Collection(Of Object)
         Dim newobj As New Collection(Of Object)
@@ -749,17 +749,17 @@ Module compalgebra
     Public Function PolyDeepCopy(ByRef p As Collection(Of Object)) As Collection(Of Object)
         ' Stream the data in 
 
-        ffff.Serialize(mmmm, p)
+        formatter.Serialize(stream, p)
         ' Deserialize reads from the current position, so the position has to be back at the start
         ' after writing.
-        mmmm.Seek(0, SeekOrigin.Begin) 'Put the read/write head back to the start to read. 
+        stream.Seek(0, SeekOrigin.Begin) 'Put the read/write head back to the start to read. 
 
         ' Create a Deep Copy of p 
-        Dim p1 = CType(ffff.Deserialize(mmmm), Collection(Of Object))
+        Dim p1 = CType(formatter.Deserialize(stream), Collection(Of Object))
         ' Truncating leaves the shared stream empty for the next copy. Without this, old data
         ' would stay in the stream. The stream and formatter are shared by every call, so copies
         ' must not run at the same time, and every object inside p must be serialisable.
-        mmmm.SetLength(0)
+        stream.SetLength(0)
         Return p1
 
     End Function
