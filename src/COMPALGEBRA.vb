@@ -989,13 +989,12 @@ Module compalgebra
     Public Function caAddPoly(ByRef obj1 As Object, ByRef obj2 As Object) As Collection(Of Object)
         Dim newpoly As New Collection(Of Object)
         Dim pterms(100) As String
-        Dim t2, var As String
+        Dim var As String
         Dim i As Integer
         Dim started As Boolean
 
         'get variable of both polys
         var = obj1(1)
-        t2 = obj2(1)
 
 
         'copy terms of obj1 to obj
@@ -1041,13 +1040,12 @@ Module compalgebra
     Public Function caSubPoly(ByRef obj1 As Object, ByRef obj2 As Object) As Collection(Of Object)
         Dim newpoly As New Collection(Of Object)
         Dim pterms(100) As String
-        Dim t2, var As String
+        Dim var As String
         Dim i As Integer
         Dim started As Boolean
 
         'get variable of both polys
         var = obj1(1)
-        t2 = obj2(1)
 
 
         'copy terms of obj1 to obj
@@ -1076,13 +1074,12 @@ Module compalgebra
     Public Function caMultPoly(ByRef obj1 As Object, ByRef obj2 As Object) As Collection(Of Object)
         Dim newpoly As New Collection(Of Object)
         Dim pterms(100) As String
-        Dim t2, var As String
+        Dim var As String
         Dim i, j As Integer
         Dim k, l As Integer
         Dim started As Boolean
         'get variable of both polys
         var = obj1(1)
-        t2 = obj2(1)
 
 
 
@@ -1278,7 +1275,6 @@ Module compalgebra
         Dim b1, b2 As String
         Dim a As New XFraction(1, 1)
         Dim b As New XFraction(1, 1)
-        Dim r As New XFraction(1, 1)
 
         If p.Count = 0 Then Exit Sub
         If p(0) Like "pol*" Then
@@ -1411,12 +1407,11 @@ Module compalgebra
 
         Dim i As Integer
         Dim maindisp As New System.Text.StringBuilder
-        Dim tempdisp As New System.Text.StringBuilder
         Dim ss, tt As String
         Dim neg As String
         Dim mode As Boolean
 
-        maindisp.Clear() : tempdisp.Clear()
+        maindisp.Clear()
         'Return standard display for a polynomial or error
 
         If Not p(0) Like "pol*" Then Return ""
@@ -1467,12 +1462,11 @@ Module compalgebra
 
         Dim i As Integer
         Dim maindisp As New System.Text.StringBuilder
-        Dim tempdisp As New System.Text.StringBuilder
         Dim ss, tt As String
         Dim neg As String
         Dim mode As Boolean
 
-        maindisp.Clear() : tempdisp.Clear()
+        maindisp.Clear()
         'Return standard display for a polynomial or error
 
         If Not p(0) Like "pol*" Then Return ""
@@ -1518,12 +1512,11 @@ Module compalgebra
 
         Dim i As Integer
         Dim maindisp As New System.Text.StringBuilder
-        Dim tempdisp As New System.Text.StringBuilder
         Dim ss, tt As String
         Dim neg As String
         Dim mode As Boolean
 
-        maindisp.Clear() : tempdisp.Clear()
+        maindisp.Clear()
         numval = 0
         'Return standard display for a polynomial or error
 
@@ -1587,7 +1580,6 @@ Module compalgebra
         Dim posterms, negterms As Integer
         Dim flagmone As Boolean
         Dim negono, firstone As Integer, flagonemone As Boolean
-        Dim disp1 As String
 
         maindisp.Clear() : tempdisp.Clear()
         'Return standard display for a polynomial or error
@@ -1686,8 +1678,7 @@ Module compalgebra
                         ' Plain strings are appended as written. Collections are displayed by
                         ' recursion.
                         If IsReference(p(i)(0)) And Not TypeOf p(i)(0) Is String Then
-                            disp1 = display(p(i)(0))
-                            s1 = disp1
+                            s1 = display(p(i)(0))
                             s3 = p(i)(0)(0)
                             s3 = Mid$(s3, 4)
                             If s3 = "1" Then
@@ -1783,8 +1774,7 @@ Module compalgebra
                     If s2 <> "0" Then
                         If IsReference(p(i)(0)) And Not TypeOf p(i)(0) Is String Then
 
-                            disp1 = display(p(i)(0))
-                            s1 = disp1
+                            s1 = display(p(i)(0))
                             s3 = p(i)(0)(0)
                             s3 = Mid$(s3, 4)
                             If s3 = "1" Then
@@ -1860,8 +1850,7 @@ Module compalgebra
                 'Its a zero term do nothing
                 If Val(s1) = 0 Then
                 ElseIf IsReference(p(i)(1)) And Not TypeOf p(i)(1) Is String Then
-                    disp1 = display(p(i)(1))
-                    s2 = disp1  'Recurse
+                    s2 = display(p(i)(1))  'Recurse
                     If s2 <> "0" Then
 
                         '---if the term is a product then do brackets if is a sum and not just prod.
@@ -2103,7 +2092,7 @@ Module compalgebra
         Dim ss As String = ""
         Dim sd As String
         Dim arr() As String
-        Dim s1, s2, var As String
+        Dim s1, s2 As String
         Dim flag1, flag2, flag3, monicflag, zeroflag, zeromodeflag, breakflag As Boolean
         Dim cnumer0, cdenom0 As Integer
         Dim vfract, cfract, cvaluefract, cvalue As ModFractions.fraction
@@ -2126,7 +2115,6 @@ Module compalgebra
         End If
 
         If p(0) Like "pol*" Then
-            var = p(1)
             monicflag = True
             For i = 2 To p.Count - 1
                 s1 = p(i)(0)
