@@ -581,8 +581,7 @@ Module ModAlgebra
         ElseIf FNtype = 26 Then
             'e(x/m+c)
             'D(f)=R(f)=R
-            Dim temp As Integer = f2
-            DoFunction.bj = T1(temp, "<AR(><#(top><A\><#(bot><A)>" & _
+            DoFunction.bj = T1(f2, "<AR(><#(top><A\><#(bot><A)>" & _
            FractBig(T1(Math.Sign(a), "<x>"), T1(Math.Abs(a))) & _
            T2(b) & _
             "<AL(><#)top><A\><#)bot><A)>")
