@@ -319,10 +319,10 @@ Public Class XFraction
         Dim mx3 As Int64
         Dim f1 As XFraction
         Dim f2 As XFraction
-        Dim uuder As Int64
+        Dim under As Int64
         If Me.n = 0 Then Return "0"
         mx = MaxSquare(Me.n)
-        ' With the square factors taken out, √(n/d) = mx·mx3·√uuder / (mx2·lud2), which leaves the
+        ' With the square factors taken out, √(n/d) = mx·mx3·√under / (mx2·lud2), which leaves the
         ' denominator rational. For example, 8/3 with mx = 2, mx2 = 1 and mx3 = 1 gives 2/3 and
         ' √6.
         lud = CLng(Me.n / (mx * mx))
@@ -330,14 +330,14 @@ Public Class XFraction
         lud2 = CLng(Me.d / (mx2 * mx2))
         mx3 = NumericExtensions.MaxSquare(lud * lud2)
         f1 = New XFraction(mx * mx3, mx2 * lud2)
-        uuder = CLng((lud * lud2) / (mx3 * mx3))
+        under = CLng((lud * lud2) / (mx3 * mx3))
         f2 = f1.Simplify()
 
         ' No surd remains, so only the rational part is returned.
-        If uuder = 1 Then Return f2.ToString(False)
-        If f2.n = 1 And f2.d = 1 Then Return NumericExtensions.AsSurd(uuder, False)
-        If f2.n = -1 And f2.d = 1 Then Return " <#minus> " + NumericExtensions.AsSurd(uuder, False)
-        Return f2.ToString(False) + NumericExtensions.AsSurd(uuder, False)
+        If under = 1 Then Return f2.ToString(False)
+        If f2.n = 1 And f2.d = 1 Then Return NumericExtensions.AsSurd(under, False)
+        If f2.n = -1 And f2.d = 1 Then Return " <#minus> " + NumericExtensions.AsSurd(under, False)
+        Return f2.ToString(False) + NumericExtensions.AsSurd(under, False)
     End Function
     Public ReadOnly Property IsTopHeavy() As Boolean
         Get
