@@ -449,15 +449,15 @@ Module ModNumeric
         'this is the standard normal cdf
         'NOTE that this routine will return the LEFT tail value for x
         'the left tail value for the standard normal curve is phi(x)
-        Dim htmlh As New System.Web.UI.DataVisualization.Charting.Chart()
+        Dim chart As New System.Web.UI.DataVisualization.Charting.Chart()
         ' A Chart is created on every call only to reach its statistics functions.
-        Return htmlh.DataManipulator.Statistics.NormalDistribution(x)
+        Return chart.DataManipulator.Statistics.NormalDistribution(x)
     End Function
 
 
     Public Function StdNormalInv_cdf(ByVal p As Double) As Double
-        Dim htmlh As New System.Web.UI.DataVisualization.Charting.Chart()
-        Return htmlh.DataManipulator.Statistics.InverseNormalDistribution(p)
+        Dim chart As New System.Web.UI.DataVisualization.Charting.Chart()
+        Return chart.DataManipulator.Statistics.InverseNormalDistribution(p)
     End Function
 
     Public Function Normal_cdf(ByVal x As Double, ByVal mu As Double, ByVal var As Double) As Double
@@ -472,10 +472,10 @@ Module ModNumeric
         'p is the critical value for the appropriate t test derived from the 1 or 2 tailed significance level
         'n = the number of pairs of data so t test is based on the tdistribution with n-2 dofs
         Dim t0 As Double
-        Dim htmlh As New System.Web.UI.DataVisualization.Charting.Chart()
+        Dim chart As New System.Web.UI.DataVisualization.Charting.Chart()
         ' A one-tailed level is doubled so the t inverse receives a two-tailed probability.
         If NumTails = 1 Then p = p * 2
-        t0 = htmlh.DataManipulator.Statistics.InverseTDistribution(p, n - 2)
+        t0 = chart.DataManipulator.Statistics.InverseTDistribution(p, n - 2)
         ' Inverts t = r√(n-2)/√(1-r²). n must exceed 2 so there are degrees of freedom.
         Return Math.Sqrt(t0 * t0 / (t0 * t0 + n - 2))
     End Function
