@@ -152,16 +152,13 @@ Module ModNumeric
         Return CLng(a * b / hcf(a, b))
     End Function
     Public Function RanLetter() As String
-        Dim a As String = "tx"
-        RanLetter = "<" & GD1(a) & ">"
+        RanLetter = "<" & GD1("tx") & ">"
     End Function
     Public Function RanLetterAtoT() As String
-        Dim a As String = "tx2"
-        RanLetterAtoT = "<" & GD1(a) & ">"
+        RanLetterAtoT = "<" & GD1("tx2") & ">"
     End Function
     Public Function RanUpper() As String
-        Dim a As String = "txupper"
-        RanUpper = GD1(a)
+        RanUpper = GD1("txupper")
     End Function
     Public Function Chance(ByRef a As Integer, ByRef b As Integer) As Boolean
         ' NextDouble lies in [0, 1), so for 0 ≤ a ≤ b this is true with chance a/b. Chance(1, 4)
@@ -169,38 +166,30 @@ Module ModNumeric
         Return (a > MathSet.RandomClass.NextDouble * b)
     End Function
     Public Function Flip(ByRef a As String, ByRef b As String) As String
-        Dim c As String = "50-50x"
-        If GD1(c) Then Return a
+        If GD1("50-50x") Then Return a
         Return b
     End Function
     Public Function FlipStr2(ByRef a As String, ByRef b As String) As String
-        Dim c As String = "50-50f"
-        If GD1(c) Then Return a
+        If GD1("50-50f") Then Return a
         Return b
     End Function
     Public Function Flip0101() As Boolean
-        Dim a As String = "50-50"
-        Return GD1(a) 'random number with 50% chance of being either 0 or 1
+        Return GD1("50-50") 'random number with 50% chance of being either 0 or 1
     End Function
     Public Function Flip0101a() As Boolean
-        Dim a As String = "50-50a"
-        Return GD1(a) 'random number with 50% chance of being either 0 or 1
+        Return GD1("50-50a") 'random number with 50% chance of being either 0 or 1
     End Function
     Public Function Flip0101b() As Boolean
-        Dim a As String = "50-50b"
-        Return GD1(a) 'random number with 50% chance of being either 0 or 1
+        Return GD1("50-50b") 'random number with 50% chance of being either 0 or 1
     End Function
     Public Function Flip0101c() As Boolean
-        Dim a As String = "50-50c"
-        Return GD1(a) 'random number with 50% chance of being either 0 or 1
+        Return GD1("50-50c") 'random number with 50% chance of being either 0 or 1
     End Function
     Public Function Flip0101d() As Boolean
-        Dim a As String = "50-50d"
-        Return GD1(a) 'random number with 50% chance of being either 0 or 1
+        Return GD1("50-50d") 'random number with 50% chance of being either 0 or 1
     End Function
     Public Function Flip2() As Boolean
-        Dim a As String = "50-50x"
-        Return GD1(a) 'random number with 50% chance of being either 0 or 1
+        Return GD1("50-50x") 'random number with 50% chance of being either 0 or 1
     End Function
     Public Function PlusMinusSign(ByVal a As Double) As String 'gives an if a<0 then " &lt;#minus&gt; " if a>=0 then " &lt;#plus&gt; "
         ' Zero takes the plus sign.
