@@ -17,8 +17,7 @@ Module ModNumeric
         DpRound = Left(s, m + n)
     End Function
     Public Function DpRoundVal(ByVal x As Double, ByVal n As Integer) As Decimal
-        Dim a As Decimal = Math.Round(x, n, MidpointRounding.AwayFromZero)
-        Return a
+        Return Math.Round(x, n, MidpointRounding.AwayFromZero)
     End Function
     Public Function SfRound(ByVal x As Double, ByVal n As Integer) As String 'round x to n significant figures - can add check that n>0 etc and add problem reporting
         Dim t1, d As Integer
@@ -239,12 +238,12 @@ Module ModNumeric
         If b > d Then Swap(b, d)
         ' True when one pair is an exact multiple above 3 and the other is not an exact multiple
         ' of 2 or 3. The smaller number of each pair must be nonzero for Mod.
-        If (c Mod a) = 0 And CDbl(c / a) > 3 Then
-            If (d Mod b) = 0 And CDbl(d / b) <= 3 Then Return False
+        If (c Mod a) = 0 And c / a > 3 Then
+            If (d Mod b) = 0 And d / b <= 3 Then Return False
             Return True
         End If
-        If (d Mod b) = 0 And CDbl(d / b) > 3 Then
-            If (c Mod a) = 0 And CDbl(c / a) <= 3 Then Return False
+        If (d Mod b) = 0 And d / b > 3 Then
+            If (c Mod a) = 0 And c / a <= 3 Then Return False
             Return True
         End If
         Return False
@@ -354,7 +353,6 @@ Module ModNumeric
         ka += kb
         kc = CDbl(ka)
         StdFormAdd = StdFormConvTo(kc)
-        ka = CDec(kc)
     End Function
     Public Function StdFormSub(ByRef a As StdForm, ByRef b As StdForm) As StdForm
         Dim a1 As StdForm = a, b1 As StdForm = b
@@ -362,7 +360,6 @@ Module ModNumeric
         ka -= kb
         kc = CDbl(ka)
         StdFormSub = StdFormConvTo(kc)
-        ka = CDec(kc)
     End Function
     Public Function StdFormConvTo(ByRef a As Double) As StdForm
         ' a must be positive, because the exponent comes from its base-10 logarithm.
