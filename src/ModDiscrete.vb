@@ -228,7 +228,7 @@ Module ModDiscrete
         Dim u(10, 10) As Integer
         Dim d(20) As Integer, dscan(20) As Integer, dpred(20) As Integer
         Dim sx(20) As String
-        Dim nodes(10) As Integer, e As Integer, f As Integer, g As Integer
+        Dim nodes(10) As Integer, e As Integer, f As Integer
         Dim h As Integer, x As Double, y As Double
         Dim lenAB, lenAC, lenAD, lenBC, lenBD, lenCD As Integer
 
@@ -708,7 +708,7 @@ Module ModDiscrete
     End Function
 
     Function PlotArc(ByRef i As Integer, ByRef j As Integer, ByRef w As Object, Optional ByRef offset As Double = 1.0) As String
-        Dim x1, y1, x2, y2, dx, dy, r, xc, yc As Double
+        Dim x1, y1, x2, y2, dx, dy, xc, yc As Double
 
         x1 = xyPair(i).x
         y1 = xyPair(i).y
