@@ -834,13 +834,11 @@ Module NumericExtensions
     Public Function Median(ByVal a(,) As Integer) As String
         'See the Double version for explanation.
 
-        Dim i, m As Integer
+        Dim i As Integer
         ' Handles single data only. Column 1 is read as the value whatever the width of dimension
         ' 1, and no working is produced.
         Dim sum_f As Double = 0
         Dim l, prev, med_f As Double
-        Dim aux As String = ""
-        m = a.GetUpperBound(1)
         For i = 0 To a.GetUpperBound(0)
             sum_f += Val(a(i, 0))
         Next i
@@ -1621,8 +1619,7 @@ Module NumericExtensions
     End Function
     <Extension()>
     Public Function ix(ByVal a As XFraction) As String
-        Dim txt = a.ToIndexInline
-        Return txt
+        Return a.ToIndexInline
     End Function
     <Extension()>
     Public Function ix(ByVal a As String) As String
@@ -1766,15 +1763,13 @@ Module NumericExtensions
         For i = (If(trivial, 1, 2)) To n
             If n Mod i = 0 Then Flist.Add(i)
         Next
-        i = Flist.Count
         ' Ran(1, count) − 1 turns a 1-based pick into a list index.
-        Return Flist(Ran(1, i) - 1)
+        Return Flist(Ran(1, Flist.Count) - 1)
     End Function
 
     <Extension()>
     Public Function Coprime(ByVal n As Integer, Optional ByVal eithersign As Boolean = False) As Integer
         Dim L As Integer
-        Dim u As String
         ' The sign of n is ignored. A prime above 10 is looked up as 1, and values up to 20 select
         ' a key such as coprimeto12 for GD1. Any other n above 20 returns 1. eithersign multiplies
         ' by the GD1 value for "+-coprime".
@@ -1782,14 +1777,12 @@ Module NumericExtensions
         If (n > 10 And n.IsPrime) Then n = 1
 
         If n <= 20 Then
-            u = "coprimeto" & n.ToString
-            L = GD1(u)
+            L = GD1("coprimeto" & n.ToString)
         Else
             L = 1
         End If
         If eithersign Then
-            u = "+-coprime"
-            L *= GD1(u)
+            L *= GD1("+-coprime")
         End If
         Return L
     End Function
