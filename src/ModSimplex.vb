@@ -47,7 +47,6 @@ Module ModSimplex
     End Sub
 
     Public Sub FillTableau(ByRef f As Boolean)
-        Dim ans As Double
         For y As Integer = 1 To no_constraints + 1
             fractio(conv(0, y)).numer = 0
             If y = no_constraints + 1 Then fractio(conv(0, y)).numer = 1
@@ -99,7 +98,6 @@ Module ModSimplex
             fractio(conv(no_vars + 1, 2)).numer = -y13 * y12 + x4 * k
         End If
 
-        ans = 0
     End Sub
 
     Public Sub SimpFindPivotCol()
