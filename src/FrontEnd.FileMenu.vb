@@ -1,5 +1,3 @@
-Imports System.Drawing.Drawing2D
-Imports System.Windows.Forms.DataVisualization.Charting
 Partial Friend Class FrontEnd
     Inherits System.Windows.Forms.Form
 
