@@ -1,6 +1,3 @@
-Imports System.Drawing.Printing
-Imports System.Math
-
 Partial Friend Class FrontEnd
     Inherits System.Windows.Forms.Form
 

@@ -1,7 +1,3 @@
-Imports System.Math
-Imports System.Runtime.InteropServices.Marshal
-Imports System.Web.UI.DataVisualization.Charting
-
 Partial Module MathSet
 
     Sub qgen(ByRef TopicCode As String, ByRef QuestionNumber As Integer, ByRef CountSubsections As Integer)
