@@ -235,9 +235,8 @@ Partial Module MathSet
         For i = 1 To qsect
             GetQ(i)
             If wr.Between(0, 10) Then
-                Dim sw As String
-                sw = "50-50" : r1 = GD1(sw)
-                sw = "ran1-10" : r2 = GD1(sw)
+                r1 = GD1("50-50")
+                r2 = GD1("ran1-10")
                 ' r1 only swaps the order of the factors, so 7 × 3 and 3 × 7 share the answer 21.
                 If r1 = 1 Then
                     q(qq, i) = r2 & " <#times> " & wr
@@ -249,9 +248,8 @@ Partial Module MathSet
 
             ' When wr is in neither range, part i gets only the answer space and no answer.
             If wr.Between(11, 12) Then
-                Dim sw As String
-                sw = "50-50" : r1 = GD1(sw)
-                sw = "ran1-12" : r2 = GD1(sw)
+                r1 = GD1("50-50")
+                r2 = GD1("ran1-12")
                 If r1 = 1 Then
                     q(qq, i) = r2 & " <#times> " & wr
                 Else
