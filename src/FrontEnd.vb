@@ -56,7 +56,7 @@ Partial Friend Class FrontEnd
         ' An empty SchoolName marks the demonstration version, which shows no licence line.
         frmAbout.lblLicensee.Text = If(SchoolName <> "", SchoolName & cr & "Licensed until " & ExpiryDate.ToLongDateString & ".", "Demonstration Version") & cr & cr & _
         "Software release date " & #2/23/2020#.ToLongDateString & "."
-        frmAbout.lblTitle.Text = AppName & " V5.03"
+        frmAbout.lblTitle.Text = AppName & " " & MPVersion
         
     End Sub
 
@@ -171,8 +171,6 @@ Partial Friend Class FrontEnd
     End Sub
 
     Public Sub RecurseNodesCopyTag(ByVal col As TreeNodeCollection)
-
-        Dim myFont As Font = New Font(Control.DefaultFont, FontStyle.Regular)
 
         For Each n As TreeNode In col
             ' Name is made to match Tag; a Tag of Nothing gives an empty Name through CStr.
