@@ -193,7 +193,7 @@ Partial Friend Class FrontEnd
                 ' The count is kept within 1 to 26. Non-numeric text gives Val 0 and becomes
                 ' "1", and "30" becomes "26".
                 If Val(num) < 1 Then num = "1"
-                If Val(num) > 26 Then num = "26"
+                If Val(num) > MaxParts Then num = MaxParts
                 'check it is a valid qid
 
                 Dim foundNodes() As TreeNode = tvwMenu.Nodes.Find(qid, True)

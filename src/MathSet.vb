@@ -10,9 +10,6 @@ Partial Module MathSet
     'Numbers Used in Examples etc
     Public Const MaxQuestions As Integer = 999
 
-    ''' <summary>
-    ''' Must stay equal to the second bound of q, an and mm, which is written there as a literal 26.
-    ''' </summary>
     Public Const MaxParts As Integer = 26 'Max number of sub-parts a question may have
     ''' <summary>
     ''' 4(√2 − 1)/3, the usual control-point distance, as a fraction of the radius, for drawing a
@@ -297,20 +294,20 @@ Partial Module MathSet
 #End Region
 
     'Arrays for storing questions and answers as created by code
-    Public q(999, 26) As String
-    Public an(999, 26) As String
+    Public q(MaxQuestions, MaxParts) As String
+    Public an(MaxQuestions, MaxParts) As String
 
     'Array to store number of parts for each question
-    Public NumParts(999) As Integer
+    Public NumParts(MaxQuestions) As Integer
     Private SubtopicCode(999) As Integer
 
     ''' <summary>
     ''' Index 0 is a placeholder, so real colours start at 1.
     ''' </summary>
     Public colour() As String = {"null", "red", "magenta", "yellow", "green", "cyan", "blue", "white", "lightgrey", "darkgrey", "black", "navy", "midblue"}
-    Public mm(999, 26) As Metric
+    Public mm(MaxQuestions, MaxParts) As Metric
 
-    Public Parts(999) As SubCount
+    Public Parts(MaxQuestions) As SubCount
 
     'Dictionary to store all the entries 
     Public Dict As New Dictionary(Of String, Ditems)
