@@ -526,17 +526,15 @@ Module ModGraphics
 
         Dim ret, ret1 As String
         Dim x(3), y(3) As Double
-        Dim xmin, ymin, xmax, ymax, xstep, ystep, boxwidth, boxheight As Double
+        Dim xmin, ymin, xmax, ymax, boxwidth, boxheight As Double
         Dim xscale, yscale As Double
-        Dim xmod, ymod, xleft, ybottom, xright, ytop, xboxleft, yboxtop, xboxright, yboxbottom As Double
+        Dim xmod, ymod, xleft, ybottom, xboxleft, yboxtop, xboxright, yboxbottom As Double
         Dim count, flags As Integer
         ret1 = ""
         xmin = gridmet.xmin
         ymin = gridmet.ymin
         xmax = gridmet.xmax
         ymax = gridmet.ymax
-        xstep = gridmet.xstep
-        ystep = gridmet.ystep
         boxwidth = gridmet.boxwidth
         boxheight = gridmet.boxheight
         xmod = xmax - xmin
