@@ -1,7 +1,6 @@
 ''' <summary>
 ''' Draws the &lt;gg:x0,y0,w,h,-1&gt;…&lt;\gg&gt; graphics of q() and an() through DoPDF. The header gives the
-''' drawing's box in centimetres with y upwards; the body is a list of tokens separated by backticks
-''' (markup.md §2).
+''' drawing's box in centimetres with y upwards; the body is a list of tokens separated by backticks.
 ''' </summary>
 Module PrintGraphics
 
