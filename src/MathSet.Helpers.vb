@@ -121,10 +121,8 @@ Partial Module MathSet
     ''' <summary>Provides the length of a phrase for the PDF document. It does not work for maths phrases.</summary>
     Public Function TextLength(ByRef Phrase As String) As Single
         ' Some phrases need <> removed first.
-        Dim col As Integer
         Dim s As String
         s = Phrase
-        col = 0
         If s.Contains("<") Then
             ' Each <#...> tag is counted as one "+" wide.
             s = Text.RegularExpressions.Regex.Replace(s, "\<\#.*?\>", "+")
