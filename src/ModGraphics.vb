@@ -336,14 +336,12 @@ Module ModGraphics
 
     Function CTRadius(ByRef gridmet As GridMetric,
                         ByRef ang As Double) As String
-        Dim xscale, yscale, x, y, xe, ye As Double
+        Dim xscale, yscale, xe, ye As Double
         xscale = gridmet.boxwidth / (gridmet.xmax - gridmet.xmin)
         yscale = gridmet.boxheight / (gridmet.ymax - gridmet.ymin)
-        x = 0
-        y = 0
         xe = xscale * Math.Cos(ToRad(ang))
         ye = yscale * Math.Sin(ToRad(ang))
-        Return grLine(x, y, xe, ye)
+        Return grLine(0, 0, xe, ye)
     End Function
 
     Function CTTick(ByRef gridmet As GridMetric,
@@ -362,16 +360,13 @@ Module ModGraphics
 
     Function CTRadiusArrow(ByRef gridmet As GridMetric,
                         ByRef ang As Double) As String
-        Dim xscale, yscale, x, y, xe, ye, offset As Double
+        Dim xscale, yscale, xe, ye As Double
         xscale = gridmet.boxwidth / (gridmet.xmax - gridmet.xmin)
         yscale = gridmet.boxheight / (gridmet.ymax - gridmet.ymin)
-        x = 0
-        y = 0
         xe = xscale * Math.Cos(ToRad(ang))
         ye = yscale * Math.Sin(ToRad(ang))
         ' Offset 1 puts a single arrowhead at the rim, pointing outward.
-        offset = 1
-        Return grLineArrow(x, y, xe, ye, offset)
+        Return grLineArrow(0, 0, xe, ye, 1)
     End Function
 
     Function CTChord(ByRef gridmet As GridMetric,
