@@ -94,9 +94,7 @@ Partial Module MathSet
                     df = RanX(1, 9, k)
                     Do : j = RanX(1, 9, k) : Loop Until j <> df
                     samediv = RanX(1, 9, df)
-                    ' MaxQuestions supplies the 999 in (999d + 100k + 10j + s)/9990, so changing
-                    ' that constant changes these answers.
-                    sfrac = New XFraction(MaxQuestions * df + 100 * k + 10 * j + samediv, 9990)
+                    sfrac = New XFraction(999 * df + 100 * k + 10 * j + samediv, 9990)
                     tx = df & "<dot>" & k & j & "<dot>" & samediv
                 End If
                 q(qq, 0) = TxConvertRecurringToFraction

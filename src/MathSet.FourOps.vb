@@ -57,14 +57,14 @@ Partial Module MathSet
 
                 If wr.Between(14, 15) Then
                     '3digit plus on short
-                    num1 = Ran(100, MaxQuestions)
-                    num2 = Ran(100, MaxQuestions)
+                    num1 = Ran(100, 999)
+                    num2 = Ran(100, 999)
                     text1 = Hrule(2.5)
                 End If
 
                 If wr = 16 Then
                     '3digit times2 digit
-                    num1 = Ran(100, MaxQuestions)
+                    num1 = Ran(100, 999)
                     num2 = Ran(10, 99)
                     text2 = Hrule(3.1)
                 End If
@@ -83,14 +83,14 @@ Partial Module MathSet
                     text2 = Hrule(3.8)
                 End If
                 If wr = 20 Then
-                    num1 = Ran(100, MaxQuestions)
-                    num2 = Ran(100, MaxQuestions)
+                    num1 = Ran(100, 999)
+                    num2 = Ran(100, 999)
                     text2 = Hrule(3.8)
                 End If
 
                 If wr = 21 Then
                     num1 = Ran(1000, 9999)
-                    num2 = Ran(100, MaxQuestions)
+                    num2 = Ran(100, 999)
                     text2 = Hrule(4.5)
                 End If
 
@@ -143,7 +143,7 @@ Partial Module MathSet
                     q(qq, sect) = CStr(factor1 * 10 ^ -shift1) & " <#times> " & CStr(factor2 * 10 ^ -shift2) & AnsSpace(mpAnswerOptions.mp8lineLong, True)
                 End If
                 If sel = 3 Then
-                    factor1 = 10 * Ran(100, MaxQuestions) + Ran(1, 9)
+                    factor1 = 10 * Ran(100, 999) + Ran(1, 9)
                     factor2 = 10 * Ran(1, 9) + Ran(1, 9)
                     If wr > 40 Then shift1 = Ran(1, 3)
                     q(qq, sect) = CStr(factor1 * 10 ^ -shift1) & " <#times> " & CStr(factor2 * 10 ^ -shift2) & AnsSpace(mpAnswerOptions.mp8lineLong, True)
@@ -155,7 +155,7 @@ Partial Module MathSet
                     q(qq, sect) = CStr(factor1 * 10 ^ -shift1) & " <#times> " & CStr(factor2 * 10 ^ -shift2) & AnsSpace(mpAnswerOptions.mp10lineLong, True)
                 End If
                 If sel = 5 Then
-                    factor1 = 10 * Ran(100, MaxQuestions) + Ran(1, 9)
+                    factor1 = 10 * Ran(100, 999) + Ran(1, 9)
                     factor2 = 10 * Ran(10, 99) + Ran(1, 9)
                     If wr > 40 Then shift1 = Ran(1, 3) : shift2 = Ran(1, 2)
                     q(qq, sect) = CStr(factor1 * 10 ^ -shift1) & " <#times> " & CStr(factor2 * 10 ^ -shift2) & AnsSpace(mpAnswerOptions.mp10lineLong, True)
@@ -306,9 +306,9 @@ Partial Module MathSet
                     ' Units digits 1 to 8 choose the divisor range and the dividend length yy.
                     Select Case sel
                         Case 1
-                            dv = rand(2, 5, "") : xx = Ran(110, MaxQuestions) : yy = 3
+                            dv = rand(2, 5, "") : xx = Ran(110, 999) : yy = 3
                         Case 2
-                            dv = rand(6, 9, "") : xx = Ran(110, MaxQuestions) : yy = 3
+                            dv = rand(6, 9, "") : xx = Ran(110, 999) : yy = 3
                         Case 3
                             dv = rand(2, 5, "") : xx = Ran(1010, 9999) : yy = 4
                         Case 4
