@@ -101,9 +101,7 @@ Partial Module MathSet
                 aj = caL("<x>", 1, a)
                 ak = caL("<x>", GD1("ran2-5"), b)
             End If
-            ' MaxParts is 26, so this branch handles part 26. Changing MaxParts moves this
-            ' question type to another part number.
-            If wr = MaxParts Then   '(a<a>+4)(b<a>+-5)
+            If wr = 26 Then   '(a<a>+4)(b<a>+-5)
                 GD2("+-pair1-10", a, b)
                 c = GD1("+-ran1-10")
                 ai = caL("<x>", 1, c)

@@ -159,7 +159,7 @@ Partial Module MathSet
                 an(qq, ques) = T1(f * b * d, v1, 2) & T2(f * (b * e + c * d), v1) & T2(f * c * e)
             End If
 
-            If wr = MaxParts Then
+            If wr = 26 Then
                 f = -rand(1, 10)
                 q(qq, ques) = T1(f, "(") & T1(b, v1) & T2(c) & ")(" & T1(d, v1) & T2(e) & ")"
                 an(qq, ques) = T1(f * b * d, v1, 2) & T2(f * (b * e + c * d), v1) & T2(f * c * e)

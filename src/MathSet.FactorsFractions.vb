@@ -452,7 +452,7 @@ Partial Module MathSet
 
             End If
 
-            If wr.Between(23, MaxParts) Then
+            If wr.Between(23, 26) Then
                 f = GDfraction("coprime2-10") : f2 = GDfraction("coprime2-10")
                 If wr >= 25 Then
                     ' A flipped fraction is top-heavy, so it prints as a mixed number. Parts 25
@@ -463,7 +463,6 @@ Partial Module MathSet
                 End If
                 f3 = f * f2
 
-                ' Only 23 and 25 multiply. Every other part number up to MaxParts divides.
                 If wr = 23 Or wr = 25 Then 'Multiplication coprime mixed
                     f3 = f * f2
                     q(qq, n1) = f.ToString(True) & " <#times> " & f2.ToString(True)

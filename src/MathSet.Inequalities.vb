@@ -113,7 +113,7 @@ Partial Module MathSet
                 If wr = 23 Or wr = 24 Then
                     list = display(caL("<x>", Aa, 0)) & S1 & f(Aa * Ee)
                 End If
-                If wr = 25 Or wr = MaxParts Then
+                If wr = 25 Or wr = 26 Then
                     list = display(caL("<x>", Aa, Cc)) & S1 & f(Aa * Ee + Cc)
                 End If
                 If wr = 27 Or wr = 28 Then
