@@ -1,5 +1,3 @@
-Imports System.Math
-Imports MATHSprint.ModNumeric
 Partial Module MathSet
 
 

@@ -1,5 +1,4 @@
 Imports System.Math
-Imports System.Web.UI.DataVisualization.Charting
 
 Partial Module MathSet
 

@@ -1,6 +1,3 @@
-Imports MathsPrint.mpExtensionMethods
-
-
 Partial Module MathSet
 
 	Sub surds()

@@ -1,4 +1,3 @@
-Imports System.Math
 
 Partial Module MathSet
 
