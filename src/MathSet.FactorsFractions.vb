@@ -324,7 +324,7 @@ Partial Module MathSet
                     'Avoid an answer of 1:
                     f2.n = Ran(1, CInt(f.d - f.n - 1))
                 Else
-                    f2.n = RanX(1, CInt(f.d - f.n), CInt(f.n + 0))
+                    f2.n = RanX(1, CInt(f.d - f.n), CInt(f.n))
                 End If
                 If wr = 1 Then
                     If Flip0101() Then Swap(f.n, f2.n)

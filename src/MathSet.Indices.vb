@@ -328,11 +328,10 @@ Partial Module MathSet
                     an(qq, a) = st & ix(index1 - index2) & If(index1 - index2 = New XFraction(0, 1), " = 1", "")
                 End If
                 If wr = 83 Then
-                    Dim tmp = c
                     ' c becomes a multiple of the fraction's denominator, so c*index1 is always a
                     ' whole index. For example, c=3 and index1=2/3: times 2 gives (x^6)^(2/3) =
                     ' x^4.
-                    c = tmp * rand(1, 3, "")
+                    c = c * rand(1, 3, "")
                     q(qq, a) = "(" & st & ix(c) & ")" & ix(index1)
                     an(qq, a) = st & ix(c * index1)
                 End If

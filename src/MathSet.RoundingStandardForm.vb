@@ -6,9 +6,9 @@ Partial Module MathSet
     '**** 11 number and algebra ****
     Public Sub dpsf()
         ' Each item's type and row come from wr and qq as they stand after GetQ(n).
-        Dim x, dp, sn, bn, mt, n, i As Integer
+        Dim dp, sn, bn, mt, n, i As Integer
         Dim sf As ModNumeric.StdForm
-        Dim v, vstr As String
+        Dim vstr As String
         Dim w As Double
 
         For n = 1 To qsect
@@ -17,21 +17,18 @@ Partial Module MathSet
             'decimal
             If wr = 1 Then
                 q(qq, 0) = "How many decimal places?"
-                v = "ran1-5"
-                dp = GD1(v)
+                dp = GD1("ran1-5")
                 ' The first digit is never 0, and the last digit (added below) is never 0. So
                 ' every digit of vstr counts, and there are exactly dp digits before the point is
                 ' placed.
-                x = 1
-                vstr = CStr(ModNumeric.Ran(x, 9))
+                vstr = CStr(ModNumeric.Ran(1, 9))
                 If dp > 2 Then
                     For i = 1 To dp - 2
                         vstr += CStr(ModNumeric.Ran(0, 9))
                     Next i
                 End If
                 If dp > 1 Then vstr += CStr(ModNumeric.Ran(1, 9))
-                v = "50-50"
-                sn = GD1(v)
+                sn = GD1("50-50")
                 ' dp = 1 must take this branch, because a single digit has no split that leaves
                 ' digits on both sides of the point.
                 If sn = 1 Or dp = 1 Then
@@ -54,10 +51,8 @@ Partial Module MathSet
             'significant figures
             If wr = 2 Then
                 q(qq, 0) = "How many significant figures?"
-                v = "ran1-5"
-                dp = GD1(v)
-                x = 1
-                vstr = CStr(ModNumeric.Ran(x, 9))
+                dp = GD1("ran1-5")
+                vstr = CStr(ModNumeric.Ran(1, 9))
                 If dp > 2 Then
                     For i = 1 To dp - 2
                         vstr += CStr(ModNumeric.Ran(0, 9))
@@ -68,8 +63,7 @@ Partial Module MathSet
                 ' This uses the same digit rule as the decimal case, so the integer mantissa has
                 ' exactly dp significant figures. Only the exponent moves the point.
                 sf.mantissa = CDec(Val(vstr))
-                v = "ran1-12"
-                sf.exponent = CInt(GD1(v) - 6)
+                sf.exponent = CInt(GD1("ran1-12") - 6)
                 q(qq, n) = ModNumeric.StdFormDisplayN(sf) & AnsSpace(mpAnswerOptions.mpShortAnswer, False)
                 an(qq, n) = CStr(dp) & " sig fig" & If(dp <> 1, "s", "")
             End If
@@ -77,8 +71,7 @@ Partial Module MathSet
             'rounding
             If wr = 11 Then
                 q(qq, 0) = "Round to the required accuracy:"
-                v = "ran1-5"
-                dp = GD1(v)
+                dp = GD1("ran1-5")
 
                 ' The value carries more places than dp, so the student has to round it.
                 w = Math.Round(RandomClass.NextDouble * (10 ^ (GD1("ran1-5") - 1)), dp + Ran(2, 4))
@@ -87,8 +80,7 @@ Partial Module MathSet
             End If
             If wr = 12 Then
                 q(qq, 0) = "Round to the required accuracy:"
-                v = "ran1-5"
-                dp = GD1(v)
+                dp = GD1("ran1-5")
                 ' The value is kept to more significant figures than asked, so rounding is needed.
                 w = SfRound(RandomClass.NextDouble * (10 ^ (GD1("ran1-7") - 3)), dp + Ran(2, 4))
                 q(qq, n) = w & " to " & dp & " s.f." & AnsSpace(mpAnswerOptions.mpMediumAnswer, True)
@@ -103,13 +95,11 @@ Partial Module MathSet
         Dim brack, jj, sf As ModNumeric.StdForm
         Dim n, qindex As Integer
         Dim xyz As String()
-        Dim v As String
         For n = 1 To qsect
             Call GetQ(n)
             If wr = 1 Then ' "is x = y valid standard form"
                 q(qq, 0) = "Is each number written in standard form? (True/False):"
-                v = "ran1-10"
-                qindex = GD1(v)
+                qindex = GD1("ran1-10")
                 ' Only qindex above 5 builds a valid form. Values 1 to 5 each break one rule, so
                 ' the share of True answers depends on the range of qindex. The ranges for 1, 3 and
                 ' above 5 stop short of the next whole number, so rounding never lifts 0.96 to 1 or
@@ -147,10 +137,10 @@ Partial Module MathSet
                 jj.mantissa = Int((RandomClass.NextDouble * 9 + 1) * 10 ^ (GD1("ran1-5") - 1))
                 jj = ModNumeric.StdFormStrip(jj)
                 If wr = 2 Then
-                    jj.exponent = CInt(rand(0, 6, "sf1"))
+                    jj.exponent = rand(0, 6, "sf1")
                 Else
                     ' wr = 4 negates the exponent, while wr = 2 uses it unnegated.
-                    jj.exponent = 0 - CInt(rand(1, 6, "sf2"))
+                    jj.exponent = 0 - rand(1, 6, "sf2")
                 End If
                 q(qq, n) = ModNumeric.StdFormDisplayS(jj)
                 an(qq, n) = ModNumeric.StdFormDisplayN(jj)
@@ -161,9 +151,9 @@ Partial Module MathSet
                 jj.mantissa = Int((RandomClass.NextDouble * 9 + 1) * 10 ^ (GD1("ran1-5") - 1))
                 jj = ModNumeric.StdFormStrip(jj)
                 If wr = 3 Then
-                    jj.exponent = CInt(rand(0, 6, "sf1"))
+                    jj.exponent = rand(0, 6, "sf1")
                 Else
-                    jj.exponent = 0 - CInt(rand(1, 6, "sf2"))
+                    jj.exponent = 0 - rand(1, 6, "sf2")
                 End If
                 ' This is the same setup as wr 2 and 4, with question and answer swapped.
                 an(qq, n) = ModNumeric.StdFormDisplayS(jj)
