@@ -1,6 +1,6 @@
 Partial Module MathSet
 
-#Region "routines - 37 of 37 - fpdconvert, percnt, ratios"
+#Region "routines - fpdconvert, percnt, ratios"
 
 
 #Region " fpd - conversion - 1.1 - 1.3 - 1.4 "
