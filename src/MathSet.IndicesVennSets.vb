@@ -247,18 +247,18 @@ Partial Module MathSet
         Dim qwe, r, k, s, j, qset As Integer
         Dim cntNone, cntA, cntB, cntAB As Integer
         Dim xx As String
-        Dim TxU, loA, loB, pap, bxb, bxu, lxa, ayo, uya, uxa, byo, yxb, notB, notAB, notAorB As String
-        pap = "" ' in neither set
-        bxb = "" ' in A only
-        bxu = "" ' in B only
-        lxa = "" ' a intersect b
-        uya = "" ' set A
-        uxa = "" ' set B
-        byo = "" ' a union b
-        yxb = "" ' a prime
+        Dim TxU, loA, loB, neither, onlyA, onlyB, AandB, AorNotB, inA, inB, AorB, notA, notB, notAB, notAorB As String
+        neither = "" ' in neither set
+        onlyA = "" ' in A only
+        onlyB = "" ' in B only
+        AandB = "" ' a intersect b
+        inA = "" ' set A
+        inB = "" ' set B
+        AorB = "" ' a union b
+        notA = "" ' a prime
         notB = "" ' b prime
         notAB = "" ' (a intersect b) prime
-        ayo = "" ' a union b prime
+        AorNotB = "" ' a union b prime
         notAorB = "" ' a prime union b
         loA = ""
         loB = ""
@@ -275,28 +275,28 @@ Partial Module MathSet
             ' Any region may receive no elements, so any of these strings can stay empty before
             ' formatting.
             If k = 1 Then
-                pap = pap & xx & ", " : cntNone = cntNone + 1
+                neither = neither & xx & ", " : cntNone = cntNone + 1
             End If
             If k = 2 Then
-                bxb = bxb & xx & ", " : cntA = cntA + 1
+                onlyA = onlyA & xx & ", " : cntA = cntA + 1
             End If
             If k = 3 Then
-                bxu = bxu & xx & ", " : cntB = cntB + 1
+                onlyB = onlyB & xx & ", " : cntB = cntB + 1
             End If
             If k = 4 Then
-                lxa = lxa & xx & ", " : cntAB = cntAB + 1
+                AandB = AandB & xx & ", " : cntAB = cntAB + 1
             End If
             If k = 2 Or k = 4 Then
-                uya = uya & xx & ", "
+                inA = inA & xx & ", "
             End If
             If k = 3 Or k = 4 Then
-                uxa = uxa & xx & ", "
+                inB = inB & xx & ", "
             End If
             If k = 2 Or k = 3 Or k = 4 Then
-                byo = byo & xx & ", "
+                AorB = AorB & xx & ", "
             End If
             If k = 1 Or k = 3 Then
-                yxb = yxb & xx & ", "
+                notA = notA & xx & ", "
             End If
             If k = 1 Or k = 2 Then
                 notB = notB & xx & ", "
@@ -305,23 +305,23 @@ Partial Module MathSet
                 notAB = notAB & xx & ", "
             End If
             If k = 1 Or k = 2 Or k = 4 Then
-                ayo = ayo & xx & ", "
+                AorNotB = AorNotB & xx & ", "
             End If
             If k = 1 Or k = 3 Or k = 4 Then
                 notAorB = notAorB & xx & ", "
             End If
         Next
-        pap = SetFormat(pap)
-        bxb = SetFormat(bxb)
-        bxu = SetFormat(bxu)
-        lxa = SetFormat(lxa)
-        uya = SetFormat(uya)
-        uxa = SetFormat(uxa)
-        byo = SetFormat(byo)
-        yxb = SetFormat(yxb)
+        neither = SetFormat(neither)
+        onlyA = SetFormat(onlyA)
+        onlyB = SetFormat(onlyB)
+        AandB = SetFormat(AandB)
+        inA = SetFormat(inA)
+        inB = SetFormat(inB)
+        AorB = SetFormat(AorB)
+        notA = SetFormat(notA)
         notB = SetFormat(notB)
         notAB = SetFormat(notAB)
-        ayo = SetFormat(ayo)
+        AorNotB = SetFormat(AorNotB)
         notAorB = SetFormat(notAorB)
         ' For example, r = 6 with letters gives "{a, b ..., f}", and with numbers gives "{1, 2
         ' ..., 6}".
@@ -331,7 +331,7 @@ Partial Module MathSet
         GD2("rancapletter", loA, loB)           'random capitol letters
         ' The sets are built once before the loop, so all parts ask about the same A, B and
         ' universal set.
-        q(qq, 0) = "If " & loA & Eq & uya & ", " & loB & Eq & uxa & " and <#universalset> = " & TxU & ", find:"
+        q(qq, 0) = "If " & loA & Eq & inA & ", " & loB & Eq & inB & " and <#universalset> = " & TxU & ", find:"
         For qwe = 1 To qsect
             ' GetQ runs for each part, so one question can mix listing parts and counting parts.
             GetQ(qwe)
@@ -341,7 +341,7 @@ Partial Module MathSet
                 Select Case qset
                     Case 1
                         q(qq, qwe) = (loA & " <#prime>")
-                        an(qq, qwe) = yxb
+                        an(qq, qwe) = notA
                     Case 2
                         q(qq, qwe) = ("" & loB & " <#prime>")
                         an(qq, qwe) = notB
@@ -350,22 +350,22 @@ Partial Module MathSet
                         an(qq, qwe) = notAB
                     Case 4
                         q(qq, qwe) = "(" & loA & " <#union> " & loB & ") <#prime>"
-                        an(qq, qwe) = pap
+                        an(qq, qwe) = neither
                     Case 5
                         q(qq, qwe) = loA & " <#intersection> " & loB
-                        an(qq, qwe) = lxa
+                        an(qq, qwe) = AandB
                     Case 6
                         q(qq, qwe) = loA & " <#union> " & loB
-                        an(qq, qwe) = byo
+                        an(qq, qwe) = AorB
                     Case 7
                         q(qq, qwe) = loA & " <#intersection> " & loB & " <#prime>"
-                        an(qq, qwe) = bxb
+                        an(qq, qwe) = onlyA
                     Case 8
                         q(qq, qwe) = loA & " <#prime> <#intersection> " & loB
-                        an(qq, qwe) = bxu
+                        an(qq, qwe) = onlyB
                     Case 9
                         q(qq, qwe) = loA & " <#union> " & loB & " <#prime>"
-                        an(qq, qwe) = ayo
+                        an(qq, qwe) = AorNotB
                     Case 10
                         q(qq, qwe) = loA & " <#prime> <#union> " & loB
                         an(qq, qwe) = notAorB
@@ -373,7 +373,7 @@ Partial Module MathSet
                         q(qq, qwe) = loA & " <#prime> <#intersection> " & loB & " <#prime>"
                         ' By De Morgan, A <#prime> <#intersection> B <#prime> is the same set as
                         ' case 4, and case 12 matches case 3.
-                        an(qq, qwe) = pap
+                        an(qq, qwe) = neither
                     Case 12
                         q(qq, qwe) = loA & " <#prime> <#union> " & loB & " <#prime>"
                         an(qq, qwe) = notAB
