@@ -6,7 +6,7 @@ Partial Module MathSet
     ''' </summary>
     Public Sub construct()
         Dim w As Integer
-        Dim angA, angB, angC, sa, sb, sc, offset, offsetP, offsetQ, PIx, PIy, mult, mult2, topang, rot90 As Double
+        Dim angA, angB, angC, sa, sb, sc, offset, offsetP, offsetQ, PIx, PIy, mult, mult2, topang, arcRadius As Double
         Dim b, c As String
         Dim gp As ModGraphics.GridInfo
         Dim gt As ModGraphics.GridMetric
@@ -123,15 +123,15 @@ Partial Module MathSet
                     ' The (-offsetQ, offsetP) term moves P off the line by 0.5*mult2, which is
                     ' between 0.2 and 0.5.
                     mult = 0.1 * rand(1, 4, "pd") : mult2 = 0.2 * rand(2, 5, "pe")
-                    ' rot90 is the distance from P to the points 0.25 either side of its foot on
+                    ' arcRadius is the distance from P to the points 0.25 either side of its foot on
                     ' AB. topang is the angle that distance makes with the perpendicular. For
-                    ' mult2 = 0.4: rot90 = 0.320 and topang = 51.3°.
-                    topang = Math.Atan(0.5 / mult2).ToDeg : rot90 = Math.Sqrt(0.25 + mult2 * mult2) * 0.5
+                    ' mult2 = 0.4: arcRadius = 0.320 and topang = 51.3°.
+                    topang = Math.Atan(0.5 / mult2).ToDeg : arcRadius = Math.Sqrt(0.25 + mult2 * mult2) * 0.5
                     PIx = 0.5 + offsetP * mult - offsetQ * mult2 : PIy = 0.5 + offsetQ * mult + offsetP * mult2
                     ' P is marked with an x because it is off the line.
                     b = b & DoLineOnly(gt, PIx - 0.035, PIy - 0.035, PIx + 0.035, PIy + 0.035) & DoLineOnly(gt, PIx - 0.035, PIy + 0.035, PIx + 0.035, PIy - 0.035) & DoText(gt, PIx - 0.07, PIy, "P")
 
-                    c = grLineGrey & b & DoArc(gt, PIx, PIy, rot90, topang + 270 + angC - 10, topang + 270 + angC + 10) & DoArc(gt, PIx, PIy, rot90, -topang + 270 + angC - 10, -topang + 270 + angC + 10)
+                    c = grLineGrey & b & DoArc(gt, PIx, PIy, arcRadius, topang + 270 + angC - 10, topang + 270 + angC + 10) & DoArc(gt, PIx, PIy, arcRadius, -topang + 270 + angC - 10, -topang + 270 + angC + 10)
                     ' Moving to the foot of the perpendicular lets the rest match the on-line
                     ' case.
                     PIx = 0.5 + offsetP * mult : PIy = 0.5 + offsetQ * mult
