@@ -9,11 +9,11 @@ Partial Module MathSet
         Dim i3, i4, i5, i6, i7, g, h As Decimal
         Dim Na, Nb As String
         Dim Ba, Bb As String
-        Dim counter As Decimal
+        Dim counter As Integer
 
         ' Each pass fills q(qq, counter) and an(qq, counter). A wr outside 1 to 12 and 21 to 30
         ' leaves both slots unwritten for that counter.
-        For counter = 1 To CDec(qsect)
+        For counter = 1 To qsect
             GetQ(counter)
 
             If wr.Between(1, 10) Then 'BIDMAS   

@@ -15,7 +15,6 @@ Partial Module MathSet
         ' pattern added ' (a+bx )(  a+cx )   special case a(1+2x)(1+y)
         Dim ques, b, c, d, e, f, g As Integer
         Dim v1, v2 As String
-        Dim s1, s2, s3, s4, s5 As New System.Collections.ObjectModel.Collection(Of Object)
         q(qq, 0) = TxMultiplyOutSimplify
         For ques = 1 To qsect
             GetQ(ques)
