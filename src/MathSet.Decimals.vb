@@ -1,7 +1,7 @@
 Partial Module MathSet
 
     Sub decimals()
-        Dim I, idx, k, df, j, samediv, third As Integer
+        Dim I, idx, k, df, j, lastDigit, third As Integer
         Dim tx As String
         Dim odec(5) As String
         Dim sd() As Decimal
@@ -93,9 +93,9 @@ Partial Module MathSet
                     k = GD1("ran1-9")
                     df = RanX(1, 9, k)
                     Do : j = RanX(1, 9, k) : Loop Until j <> df
-                    samediv = RanX(1, 9, df)
-                    sfrac = New XFraction(999 * df + 100 * k + 10 * j + samediv, 9990)
-                    tx = df & "<dot>" & k & j & "<dot>" & samediv
+                    lastDigit = RanX(1, 9, df)
+                    sfrac = New XFraction(999 * df + 100 * k + 10 * j + lastDigit, 9990)
+                    tx = df & "<dot>" & k & j & "<dot>" & lastDigit
                 End If
                 q(qq, 0) = TxConvertRecurringToFraction
 
