@@ -1,5 +1,3 @@
-Imports System.Math
-
 Partial Module MathSet
 
 	Public Sub binomial()

@@ -1,5 +1,4 @@
 Option Explicit On
-Imports System.Math
 Partial Module MathSet
    Sub chainrule()
 

@@ -1,8 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Web.UI.DataVisualization.Charting
-
 Module MathSet
 #Region "Common Variables"
     'any variables that are used throughout the module are declared here

@@ -1,11 +1,3 @@
-Imports MathFunctions
-Imports MathFractions
-Imports MathMatrices
-Imports EnumerableExtensions
-Imports CharacterExtensions
-Imports NumericExtensions
-Imports StringExtensions
-
 Partial Module MathSet
 
     Public Sub logexp1()

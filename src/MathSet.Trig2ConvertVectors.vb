@@ -1,5 +1,3 @@
-Imports ExtensionsVector
-
 Partial Module MathSet
 
     Sub trig2()

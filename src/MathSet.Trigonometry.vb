@@ -1,5 +1,4 @@
 Imports System.Math
-Imports MathsExtension
 
 Partial Module MathSet
 
