@@ -26,8 +26,7 @@ Module MathSet
             If wr.Between(15, 16) Then GD2("AlgParts", d, a)
             If wr.Between(21, 22) Then GD2("AlgFunctions", d, a)
             If wr.Between(23, 24) Then GD2("AlgCalculus", d, a)
-            ' MaxParts is 26, so this pair covers wr 25 and 26.
-            If wr.Between(25, MaxParts) Then GD2("AlgSequences", d, a)
+            If wr.Between(25, 26) Then GD2("AlgSequences", d, a)
             If wr.Between(31, 32) Then GD2("AlgGraphs", d, a)
             If wr.Between(33, 34) Then GD2("AlgLinearGraph", d, a)
             If wr.Between(35, 36) Then GD2("AlgGraphTransform", d, a)
@@ -133,8 +132,7 @@ Module MathSet
                 q(qq, i) = FormatText(d, 2, mpQA.Q) & AnsSpace(mpAnswerOptions.mp4lineLong, True)
                 an(qq, i) = FormatText(b, 1, mpQA.A)
             End If
-            If wr.Between(21, MaxParts) Then
-                ' With MaxParts at 26 this reaches Proof1 to Proof6.
+            If wr.Between(21, 26) Then
                 GD2("Proof" & wr - 20, d, b)
                 q(qq, 0) = "Prove the following statements:"
                 q(qq, i) = FormatText(d, 2, mpQA.Q) & AnsSpace(mpAnswerOptions.mp4lineLong, True)

@@ -164,7 +164,7 @@ Partial Module MathSet
                     ' Power rule: 3 log 2 = log 8.
                     nx = num2 & "log<_>" & base_ & "<\_> " & p_ : sol = nx & " = log<_>" & base_ & "<\_> " & p_ ^ num2
                 End If
-                If wr = MaxParts Then
+                If wr = 26 Then
                     GD3("triple100powmult", p_, num2, num3)
                     nx = num2 & "log<_>" & base_ & "<\_> " & p_ & " <#plus> log<_>" & base_ & "<\_> " & num3
                     sol = nx & " = log<_>" & base_ & "<\_> " & p_ ^ num2 * num3

@@ -146,8 +146,7 @@ Partial Module MathSet
             '21 - 30 Find numbers with a given mean, median, mode or range
             If wr.Between(21, 30) Then
 
-                ' MaxParts is 26, so this branch is part 26.
-                If wr = MaxParts Then
+                If wr = 26 Then
 
                     i = rand(0, 20, "stat1")
                     q(qq, 0) = "Work out the following:"

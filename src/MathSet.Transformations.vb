@@ -69,7 +69,7 @@ Partial Module MathSet
             End If
 
             ' These parts show both shapes and ask which transformation maps one onto the other.
-            If wr = 3 Or wr = 4 Or wr = 8 Or wr = 16 Or wr = 17 Or wr = MaxParts Then
+            If wr = 3 Or wr = 4 Or wr = 8 Or wr = 16 Or wr = 17 Or wr = 26 Then
                 a2 = True
             End If
 
@@ -181,7 +181,7 @@ Partial Module MathSet
                 pic2 = DoTransform2(pic, trans, 0, 0)
             End If
 
-            If wr = 21 Or wr = MaxParts Then
+            If wr = 21 Or wr = 26 Then
                 k = GD1("ran1-3")
                 If k = 1 Then
                     trans = MatEnlarge2
@@ -224,7 +224,7 @@ Partial Module MathSet
                 ' This replaces the section heading set before the loop whenever any part is a
                 ' naming question.
                 q(qq, 0) = "What transformation moves the grey shape onto the black shape?"
-                If (wr = MaxParts) Then
+                If (wr = 26) Then
                     ' For the last part, the two polygons and their shade codes are written in the
                     ' reverse order from the other naming parts.
                     ques2 += DoPolygon(gm, pic2, mpRectMode.mpRectFill) + grShadeGrey + DoPolygon(gm, pic, mpRectMode.mpRectFill) + grShadeBlack

@@ -207,9 +207,7 @@ Partial Module MathSet
             ' Numbers without a calculator
             If Between(wr, 24, 29) Then
                 q(qq, 0) = "Work out the value of the following (correct to 3 sig figs):"
-                ' MaxParts is 26, so this range is wr 24 to 26 with part 0 to 2. Changing MaxParts
-                ' changes which questions land here and could overlap the inverse range below.
-                If Between(wr, 24, MaxParts) Then
+                If Between(wr, 24, 26) Then
                     part = wr - 24
                     t = Ran(1, 89)
                     q(qq, n) = trigname(part) & "(" & t & Deg & ")"
