@@ -2,26 +2,24 @@ Option Explicit On
 Partial Module MathSet
    Sub chainrule()
 
-      Dim num, den, nn, dd, mm As Integer
+      Dim num, den, nn, mm As Integer
       Dim cola As New System.Collections.ObjectModel.Collection(Of Object)
-      Dim c As New System.Collections.ObjectModel.Collection(Of Object)
       Dim fnout1 As String = ""
       Dim fninb1 As String = ""
       Dim fnout2 As String = ""
       Dim fninb2 As String = ""
-      Dim strsf As String
       q(qq, 0) = "Differentiate the following with respect to <x>:"
       For z = 1 To qsect
          GetQ(z)
          If Between(wr, 1, 2) Then
 
-            strsf = "ran2-10" : den = CInt(GD1(strsf))
+            den = CInt(GD1("ran2-10"))
             mm = NumericExtensions.Coprime(den, True)
             ' wr=1 keeps a unit coefficient and skips the random draw.
             If wr = 1 Then num = 1 : GoTo a2
             num = CInt(rand(2, 10, "") * Val(GD1("+-a")))
 a2:         cola = caL("<x>", CStr(den), CStr(mm))
-            strsf = "ran1-7" : nn = CInt(GD1(strsf) + 1)
+            nn = CInt(GD1("ran1-7") + 1)
             fnout1 = LCoeff(num) & "(" & display(cola) & ")" & DoIndex(CStr(nn))
             ' The chain rule on num(den<x> + mm)^nn gives num·nn·den(den<x> + mm)^(nn-1); for
             ' example num=3, den=2, nn=4 gives 24(...)^3.
@@ -29,12 +27,12 @@ a2:         cola = caL("<x>", CStr(den), CStr(mm))
          End If
          If Between(wr, 6, 9) Then
 
-            strsf = "ran2-10" : den = CInt(GD1(strsf))
+            den = CInt(GD1("ran2-10"))
             mm = NumericExtensions.Coprime(den, True)
             If wr = 6 Or wr = 8 Then num = 1 : GoTo b2
             num = CInt(rand(2, 10, "") * Val(GD1("+-a")))
 b2:         cola = caL("<x>", CStr(den), CStr(mm))
-            strsf = "ran1-7" : nn = CInt(GD1(strsf))
+            nn = CInt(GD1("ran1-7"))
             If Between(wr, 6, 7) Then
                fnout1 = LCoeff(num) & "(" & display(cola) & ")" & DoIndex(CStr(-nn))
                ' With a negative index the power drops by one, so -nn becomes -(nn+1) and the

@@ -174,7 +174,6 @@ Partial Module MathSet
     '------------------------------------------------------------------
     Public Sub ST_definitions()
         Dim i As Integer
-        Dim ss As String
         Dim dum1 As String = ""
         Dim dum2 As String = ""
 
@@ -185,7 +184,7 @@ Partial Module MathSet
             If wr = 1 Then 'qualitative or quantitative
                 ' Each part rewrites the heading, so the last part's wr decides the heading shown.
                 q(qq, 0) = "Decide whether the following are examples of qualitative or quantitative data:"
-                ss = "QualQuant" : GD2(ss, dum1, dum2)
+                GD2("QualQuant", dum1, dum2)
                 q(qq, i) = dum1 & AnsSpace(mpAnswerOptions.mp2lineMedium, True)
                 ' Only the code "ql" counts as qualitative; any other value gives quantitative.
                 If dum2 = "ql" Then an(qq, i) = "QUALitative." _
@@ -195,7 +194,7 @@ Partial Module MathSet
 
             If wr = 2 Then 'discrete or continuous
                 q(qq, 0) = "Decide whether the following are examples of discrete or continuous data:"
-                ss = "DiscCont" : GD2(ss, dum1, dum2)
+                GD2("DiscCont", dum1, dum2)
                 q(qq, i) = dum1 & AnsSpace(mpAnswerOptions.mp2lineMedium, True)
                 ' Only "d" counts as discrete; any other value gives continuous.
                 If dum2 = "d" Then an(qq, i) = "Discrete." _
@@ -204,7 +203,7 @@ Partial Module MathSet
 
             If wr = 3 Then
                 q(qq, 0) = "Answer the following:"
-                ss = "CensusSample" : GD2(ss, dum1, dum2)
+                GD2("CensusSample", dum1, dum2)
                 dum2 = FormatText(dum2, 1, mpQA.A)
                 q(qq, i) = dum1 & AnsSpace(mpAnswerOptions.mp4lineLong, True)
                 an(qq, i) = dum2
@@ -212,7 +211,7 @@ Partial Module MathSet
 
             If wr = 4 Then
                 q(qq, 0) = "Define the following:"
-                ss = "SamplingTypes" : GD2(ss, dum1, dum2)
+                GD2("SamplingTypes", dum1, dum2)
                 dum2 = FormatText(dum2, 1, mpQA.A)
                 ' wr 4 shows the term and asks for its definition; wr 5 uses the same table the
                 ' other way round.
@@ -222,7 +221,7 @@ Partial Module MathSet
 
             If wr = 5 Then
                 q(qq, 0) = "Name the following sampling methods:"
-                ss = "SamplingTypes" : GD2(ss, dum1, dum2)
+                GD2("SamplingTypes", dum1, dum2)
                 dum2 = FormatText(dum2, 1, mpQA.A)
                 ' The formatted description is the question here, and the term is the answer.
                 q(qq, i) = dum2 & AnsSpace(mpAnswerOptions.mp2lineLong, True)
@@ -231,7 +230,7 @@ Partial Module MathSet
 
             If wr = 6 Then
                 q(qq, 0) = "Answer the following:"
-                ss = "SamplingProCon" : GD2(ss, dum1, dum2)
+                GD2("SamplingProCon", dum1, dum2)
                 dum2 = FormatText(dum2, 1, mpQA.A)
                 q(qq, i) = dum1 & AnsSpace(mpAnswerOptions.mp4lineLong, True)
                 an(qq, i) = dum2
@@ -239,7 +238,7 @@ Partial Module MathSet
 
             If wr = 7 Then
                 q(qq, 0) = "Answer the following:"
-                ss = "CorrelTerms1" : GD2(ss, dum1, dum2)
+                GD2("CorrelTerms1", dum1, dum2)
                 ' Only wr 7 and 8 format the question text as well as the answer.
                 dum1 = FormatText(dum1, 1, mpQA.Q)
                 dum2 = FormatText(dum2, 1, mpQA.A)
@@ -249,7 +248,7 @@ Partial Module MathSet
 
             If wr = 8 Then
                 q(qq, 0) = "Answer the following:"
-                ss = "CorrelTerms2" : GD2(ss, dum1, dum2)
+                GD2("CorrelTerms2", dum1, dum2)
                 dum1 = FormatText(dum1, 1, mpQA.Q)
                 dum2 = FormatText(dum2, 1, mpQA.A)
                 q(qq, i) = dum1 & AnsSpace(mpAnswerOptions.mp4lineLong, True)

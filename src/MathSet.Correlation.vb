@@ -336,7 +336,7 @@ Partial Module MathSet
                             & "The data set is then coded using {3}<#nbsp>=<#nbsp>log<#nbsp>{1} and {2}<#nbsp>=<#nbsp>log<#nbsp>{0} to give a linear relationship; " _
                             & "find a new equation connecting {3} and {2}.", xt, yt, cap1, cap2, coef1X, coef1Y)
                         q(qq, n_) = FormatText(pts, 1, mpQA.Q) & AnsSpace(mpAnswerOptions.mp4lineLong, True)
-                        an(qq, n_) = String.Format("{0} = {1}", CStr(cap2), T1(coef2X, "") & Term(coef1Y, cap1))
+                        an(qq, n_) = String.Format("{0} = {1}", cap2, T1(coef2X, "") & Term(coef1Y, cap1))
                     End If
                 End If
                 ' These forms model y = a b^x. Only y is logged, so Y = log a + (log b) X. For
@@ -364,7 +364,7 @@ Partial Module MathSet
                             & "The data set is then coded using {3}<#nbsp>=<#nbsp>log<#nbsp>{1} and {2}<#nbsp>=<#nbsp>{0} to give a linear relationship; " _
                             & "find a new equation connecting {3} and {2}.", xt, yt, cap1, cap2, coef1X, coef1Y)
                         q(qq, n_) = FormatText(pts, 1, mpQA.Q) & AnsSpace(mpAnswerOptions.mp4lineLong, True)
-                        an(qq, n_) = String.Format("{0} = {1}", CStr(cap2), T1(coef2X, "") & Term(coef2Y, cap1))
+                        an(qq, n_) = String.Format("{0} = {1}", cap2, T1(coef2X, "") & Term(coef2Y, cap1))
                     End If
                 End If
             End If

@@ -4,7 +4,7 @@ Partial Module MathSet
 
         '  Questions on logs in the form log'(base)''x = ' log"(base)" ' , 2^n = 1/8 log"2"1/8 = log"n"2
         Dim q_, p_, base_, num2, num3, xneg_ As Integer
-        Dim expo, logVal, eVal As Double
+        Dim expo, logVal As Double
         Dim n1 As String = ""
         Dim px1 As String = ""
         Dim p1 As String = ""
@@ -118,7 +118,6 @@ Partial Module MathSet
             If wr.Between(16, 17) Then
                 q(qq, 0) = "Use a calculator to find the value of the following correct to 4 d.p.:"
                 base_ = rand(2, 12, "")
-                eVal = Math.Exp(1) ' 2.718281828459
                 Do
                     expo = Ran(10, 9990) * 0.0001 + rand(0, 5, "")
                     ' p_ is an Integer, so base_ ^ expo is rounded to a whole number and the
