@@ -16,7 +16,7 @@ Partial Module MathSet
         Dim m1, m2 As Matrix2
         Dim m3, m4 As Matrix3
         Dim h, j, k, l As Integer
-        Dim card As String
+        Dim scalar As String
         qu = ""
         ans = ""
 
@@ -73,8 +73,7 @@ Partial Module MathSet
             End If
             If wr = 7 Then
                 qu = m1.ToString & MATsqr2 & AnsSpace(mpAnswerOptions.mp6lineLong, True)
-                ' This literal must stay the same as MATsqr2 & Eq.
-                ans = m1.ToString & "<AC(><2><A\><A)> = " & m1.MultWorking(m1) & Eq & (m1 * m1).ToString
+                ans = m1.ToString & MATsqr2 & Eq & m1.MultWorking(m1) & Eq & (m1 * m1).ToString
             End If
             If wr = 8 Then
                 qu = "Det" & m1.ToString & AnsSpace(mpAnswerOptions.mp4lineLong, True)
@@ -119,19 +118,19 @@ Partial Module MathSet
                 ' The inverse is written as a sign and 1/|Det| in front of InverseTimesDet. For
                 ' example, Det = -4 gives a minus sign and 1/4. This relies on the redraw loop
                 ' above keeping Det non-zero.
-                ans = m1.ToString & "<AC(><^><#minus>1<\^><A\><A)> = " & T1(Sign(m1.Det), " " & FractBig(1, Abs(m1.Det)) & " ") & m1.InverseTimesDet.ToString
+                ans = m1.ToString & MATinv2 & Eq & T1(Sign(m1.Det), " " & FractBig(1, Abs(m1.Det)) & " ") & m1.InverseTimesDet.ToString
             End If
 
             If wr.Between(21, 22) Then
                 ' Matrix products don't commute. So for type 21 (m1X = m2) the inverse goes on the
                 ' left, and for type 22 (Xm1 = m2) it goes on the right.
                 qu = "If " & If(wr = 21, m1.ToString & StringExtensions.b("X"), StringExtensions.b("X") & m1.ToString) & Eq & m2.ToString & ", find matrix <bb>X<nn>."
-                ' card is built once so both steps of the working show the same scalar.
-                card = T1(Sign(m1.Det), " " & FractBig(1, Abs(m1.Det)) & " ")
+                ' scalar is built once so both steps of the working show the same value.
+                scalar = T1(Sign(m1.Det), " " & FractBig(1, Abs(m1.Det)) & " ")
                 If wr = 21 Then
-                    ans = StringExtensions.b("X") & Eq & m1.ToString & MATinv2 & m2.ToString & Eq & card & m1.InverseTimesDet.ToString & m2.ToString & Eq & card & (m1.InverseTimesDet * m2).ToString
+                    ans = StringExtensions.b("X") & Eq & m1.ToString & MATinv2 & m2.ToString & Eq & scalar & m1.InverseTimesDet.ToString & m2.ToString & Eq & scalar & (m1.InverseTimesDet * m2).ToString
                 Else
-                    ans = StringExtensions.b("X") & Eq & m2.ToString & m1.ToString & "<AC(><^><#minus>1<\^><A\><A)> = " & card & m2.ToString & m1.InverseTimesDet.ToString & Eq & card & (m2 * m1.InverseTimesDet).ToString
+                    ans = StringExtensions.b("X") & Eq & m2.ToString & m1.ToString & MATinv2 & Eq & scalar & m2.ToString & m1.InverseTimesDet.ToString & Eq & scalar & (m2 * m1.InverseTimesDet).ToString
                 End If
             End If
 
@@ -205,9 +204,8 @@ Partial Module MathSet
 
             If wr = 42 Then
                 qu = m3.ToString & MATinv3 & AnsSpace(mpAnswerOptions.mp6lineLong, True)
-                ' This literal must stay the same as MATinv3 & Eq. As with 2×2, Det is non-zero
-                ' here because wr is at least 40.
-                ans = m3.ToString & "<AC(><^><#minus>1<\^><A\><A\><A)> = " & T1(Sign(m3.Det), " " & FractBig(1, Abs(m3.Det)) & " ") & m3.InverseTimesDet.ToString
+                ' As with 2×2, Det is non-zero here because wr is at least 40.
+                ans = m3.ToString & MATinv3 & Eq & T1(Sign(m3.Det), " " & FractBig(1, Abs(m3.Det)) & " ") & m3.InverseTimesDet.ToString
             End If
 
             q(qq, i) = qu
