@@ -20,8 +20,8 @@ Partial Module MathSet
         Dim riStr As String, rfStr As String
         Dim numlow As XFraction, numhigh As XFraction
 
-        Dim slowStr As String = ""
-        Dim shighStr As String = ""
+        Dim upperStr As String = ""
+        Dim lowerStr As String = ""
 
         Dim M As Collection(Of Object), N As Collection(Of Object), O As Collection(Of Object)
 
@@ -310,8 +310,8 @@ Partial Module MathSet
                     ' J^D.
                     Call AllIndicesTimesN(N, D)
 
-                    slowStr = evaluate(N, i & "/1", True)
-                    shighStr = evaluate(N, J & "/1", True)
+                    upperStr = evaluate(N, i & "/1", True)
+                    lowerStr = evaluate(N, J & "/1", True)
 
                     ' Limits become J^D and i^D, so the fractional powers in the integral evaluate
                     ' to whole numbers: with D = 3 and J = 2 the limit is 8, and 8^(4/3) = 16. The
@@ -340,13 +340,11 @@ Partial Module MathSet
                 Call integrate(M)
                 caDisplayRoots = False
                 If Between(H, 1, 4) Then
-                    ' slowStr holds the value at the upper limit and shighStr the value at the
-                    ' lower, so the final difference is upper minus lower. For H 5 to 7 both were
-                    ' set from N above and are not overwritten here.
-                    slowStr = evaluate(M, numhigh.n & "/" & numhigh.d, True)
-                    shighStr = evaluate(M, numlow.n & "/" & numlow.d, True)
+                    ' For H 5 to 7 both were set from N above and are not overwritten here.
+                    upperStr = evaluate(M, numhigh.n & "/" & numhigh.d, True)
+                    lowerStr = evaluate(M, numlow.n & "/" & numlow.d, True)
                 End If
-                nStr = nStr & MATlsq2 & display(M) & MATrsq2 & rfStr & "<cr> = (" & slowStr.AsFraction & ") <#minus> (" & shighStr.AsFraction & ") = " & (slowStr.ToFraction - shighStr.ToFraction).ToString(True)
+                nStr = nStr & MATlsq2 & display(M) & MATrsq2 & rfStr & "<cr> = (" & upperStr.AsFraction & ") <#minus> (" & lowerStr.AsFraction & ") = " & (upperStr.ToFraction - lowerStr.ToFraction).ToString(True)
 
                 mStr = MATint2 & riStr & mStr & " d<x>" & AnsSpace(If(H >= 4, mpAnswerOptions.mp6lineMedium, mpAnswerOptions.mp4lineMedium), If(H >= 4, True, False))
             End If
@@ -541,11 +539,9 @@ Partial Module MathSet
                 nStr = MATint2 & riStr & display(M) & " d<x> = "
                 Call integrate(M)
                 caDisplayRoots = False
-                ' As in the linear case, slowStr is the upper-limit value and shighStr the
-                ' lower-limit value.
-                slowStr = evaluate(M, numhigh.n & "/" & numhigh.d, True)
-                shighStr = evaluate(M, numlow.n & "/" & numlow.d, True)
-                nStr = nStr & MATlsq2 & display(M) & MATrsq2 & rfStr & "<cr> = (" & slowStr.AsFraction & ") <#minus> (" & shighStr.AsFraction & ") = " & (slowStr.ToFraction - shighStr.ToFraction).ToString(True)
+                upperStr = evaluate(M, numhigh.n & "/" & numhigh.d, True)
+                lowerStr = evaluate(M, numlow.n & "/" & numlow.d, True)
+                nStr = nStr & MATlsq2 & display(M) & MATrsq2 & rfStr & "<cr> = (" & upperStr.AsFraction & ") <#minus> (" & lowerStr.AsFraction & ") = " & (upperStr.ToFraction - lowerStr.ToFraction).ToString(True)
 
                 mStr = MATint2 & riStr & mStr & " d<x>" & AnsSpace(If(H >= 4, mpAnswerOptions.mp6lineMedium, mpAnswerOptions.mp4lineMedium), If(H >= 4, True, False))
 
