@@ -78,7 +78,7 @@ Partial Module MathSet
                 ' notation and the flag does not carry into the next question.
                 mStr = display(M)
                 caDisplayRoots = False
-                nStr = "<AL(><#integraltp><A\><#integralbt><A)> " & display(M) & " d<x> = "
+                nStr = MATint2 & " " & display(M) & " d<x> = "
                 Call integrate(M)
                 caDisplayRoots = False
                 nStr = nStr & display(M) & " + <c>"
@@ -88,7 +88,7 @@ Partial Module MathSet
                     mStr = mStr & AnsSpace(If(H >= 4, mpAnswerOptions.mp2lineMedium, mpAnswerOptions.mpMediumAnswer), If(H >= 4, True, False))
                     nStr = "<y> = " & nStr
                 Else
-                    mStr = "<AL(><#integraltp><A\><#integralbt><A)> " & mStr & " d<x>" & AnsSpace(If(H >= 4, mpAnswerOptions.mp2lineMedium, mpAnswerOptions.mpMediumAnswer), If(H >= 4, True, False))
+                    mStr = MATint2 & " " & mStr & " d<x>" & AnsSpace(If(H >= 4, mpAnswerOptions.mp2lineMedium, mpAnswerOptions.mpMediumAnswer), If(H >= 4, True, False))
                 End If
             End If
             If Between(wr, 11, 18) Or Between(wr, 31, 38) Then            'Indefinite integrals of quadratic fn
@@ -126,7 +126,7 @@ Partial Module MathSet
                     M = polyNeaten(M)
                     mStr = display(M)
 
-                    nStr = "<AL(><#integraltp><A\><#integralbt><A)> " & display(M) & " d<x> = "
+                    nStr = MATint2 & " " & display(M) & " d<x> = "
                     Call integrate(M)
                     caDisplayRoots = False
                     nStr = nStr & display(M) & " + <c>"
@@ -155,7 +155,7 @@ Partial Module MathSet
                         ' expanded product O.
                         O = caMultPoly(N, M)
 
-                        nStr = "<AL(><#integraltp><A\><#integralbt><A)> " & display(O) & " d<x> = "
+                        nStr = MATint2 & " " & display(O) & " d<x> = "
                         Call integrate(O)
                         nStr = nStr & display(O) & " + <c>"
                     End If
@@ -171,7 +171,7 @@ Partial Module MathSet
                         ' expands it before integrating.
                         mStr = display(caPrd(M, N, "1", "1"))
                         O = caMultPoly(N, M)
-                        nStr = "<AL(><#integraltp><A\><#integralbt><A)> " & display(O) & " d<x> = "
+                        nStr = MATint2 & " " & display(O) & " d<x> = "
                         Call integrate(O)
                         nStr = nStr & display(O) & " + <c>"
                     End If
@@ -196,7 +196,7 @@ Partial Module MathSet
 
                         mStr = display(caPrd(M, N, "1", "1"))
                         O = caMultPoly(N, M)
-                        nStr = "<AL(><#integraltp><A\><#integralbt><A)> " & display(O) & " d<x> = "
+                        nStr = MATint2 & " " & display(O) & " d<x> = "
                         Call integrate(O)
                         nStr = nStr & display(O) & " + <c>"
                     End If
@@ -221,7 +221,7 @@ Partial Module MathSet
                         ' to M. The answer therefore integrates M directly.
                         mStr = FractBig(display(O), display(N))
 
-                        nStr = "<AL(><#integraltp><A\><#integralbt><A)> " & display(M) & " d<x> = "
+                        nStr = MATint2 & " " & display(M) & " d<x> = "
                         Call integrate(M)
                         nStr = nStr & display(M) & " + <c>"
                     End If
@@ -233,7 +233,7 @@ Partial Module MathSet
                         mStr = mStr & AnsSpace(mpAnswerOptions.mp4lineLong, True)
                         nStr = "<y> = " & nStr
                     Else
-                        mStr = "<AL(><#integraltp><A\><#integralbt><A)> " & mStr & " d<x>" & AnsSpace(mpAnswerOptions.mp4lineLong, True)
+                        mStr = MATint2 & " " & mStr & " d<x>" & AnsSpace(mpAnswerOptions.mp4lineLong, True)
                     End If
                 End If
 
