@@ -11,8 +11,8 @@ Partial Module MathSet
         Dim nx As String = ""
         Dim sol As String = ""
         Dim baseTerm As String = ""
-        Dim qn2k, pk, qn1k, nxens, nxbr, nxcr, nxb, nxc As String
-        Dim nxbe As String = ""
+        Dim xArg, yArg, zArg, xCoeff, yCoeff, zCoeff, plusConst, minusConst As String
+        Dim logPrefix As String = ""
         Dim termX, termY, termZ As String
 
         'decide on q
@@ -190,10 +190,10 @@ Partial Module MathSet
                 Dim qn1 As Integer = Int((wr - 31) / 5)
 
                 Select Case qn1
-                    Case 0 : q(qq, 0) = "Write as a single logarithm:" : nxbe = "log<_>10<\_>" : baseTerm = "10"
-                    Case 1 : q(qq, 0) = "Write as a single logarithm:" : nxbe = "log<_><a><\_>" : baseTerm = "<a>"
-                    Case 2 : q(qq, 0) = "Write in terms of log<_>10<\_> <x>, log<_>10<\_> <y> and log<_>10<\_> <z>:" : nxbe = "log<_>10<\_>" : baseTerm = "10"
-                    Case 3 : q(qq, 0) = "If <p> = log<_><a><\_> <x>, <q> = log<_><a><\_> <y> and <r> = log<_><a><\_> <z>, write the following in terms of <p>, <q> and <r>:" : nxbe = "log<_><a><\_>" : baseTerm = "<a>"
+                    Case 0 : q(qq, 0) = "Write as a single logarithm:" : logPrefix = "log<_>10<\_>" : baseTerm = "10"
+                    Case 1 : q(qq, 0) = "Write as a single logarithm:" : logPrefix = "log<_><a><\_>" : baseTerm = "<a>"
+                    Case 2 : q(qq, 0) = "Write in terms of log<_>10<\_> <x>, log<_>10<\_> <y> and log<_>10<\_> <z>:" : logPrefix = "log<_>10<\_>" : baseTerm = "10"
+                    Case 3 : q(qq, 0) = "If <p> = log<_><a><\_> <x>, <q> = log<_><a><\_> <y> and <r> = log<_><a><\_> <z>, write the following in terms of <p>, <q> and <r>:" : logPrefix = "log<_><a><\_>" : baseTerm = "<a>"
                 End Select
 
                 If qnn.Between(1, 4) Then
@@ -214,10 +214,10 @@ Partial Module MathSet
                     End If
 
                     'display question and answer
-                    qn2k = "<x>" : pk = "<y>" : qn1k = "<z>" : nxens = p_ : nxbr = base_ : nxcr = num2
-                    If qn1.Between(0, 2) Then termX = nxbe & "<x>" : termY = nxbe & "<y>" : termZ = nxbe & "<z>" Else termX = "<p>" : termY = "<q>" : termZ = "<r>"
+                    xArg = "<x>" : yArg = "<y>" : zArg = "<z>" : xCoeff = p_ : yCoeff = base_ : zCoeff = num2
+                    If qn1.Between(0, 2) Then termX = logPrefix & "<x>" : termY = logPrefix & "<y>" : termZ = logPrefix & "<z>" Else termX = "<p>" : termY = "<q>" : termZ = "<r>"
                     ' Forms 1 and 3 have no constant, so both constant strings are empty.
-                    If qnn = 1 Or qnn = 3 Then nxb = "" : nxc = "" Else nxb = Plus & num3 : nxc = Minus & num3
+                    If qnn = 1 Or qnn = 3 Then plusConst = "" : minusConst = "" Else plusConst = Plus & num3 : minusConst = Minus & num3
 
                     ' Order matters here. The 1 and 3 root steps run before the halving and the
                     ' 5-to-3 step, and a 3 is reset to 1 so the later checks pass over it. A drawn
@@ -225,26 +225,26 @@ Partial Module MathSet
                     ' becomes a square root.
                     If qnn.Between(3, 4) Then
                         'an entry of 1 becomes 1/2 and the term is shown as a square root
-                        If p_ = 1 Then nxens = fract(1, 2) : qn2k = root(qn2k, 2)
-                        If base_ = 1 Then nxbr = fract(1, 2) : pk = root(pk, 2)
-                        If num2 = 1 Then nxcr = fract(1, 2) : qn1k = root(qn1k, 2)
-                        If num3 = 1 Then nxb = Plus & fract(1, 2) : nxc = Minus & fract(1, 2) : baseTerm = root(baseTerm, 2)
+                        If p_ = 1 Then xCoeff = fract(1, 2) : xArg = root(xArg, 2)
+                        If base_ = 1 Then yCoeff = fract(1, 2) : yArg = root(yArg, 2)
+                        If num2 = 1 Then zCoeff = fract(1, 2) : zArg = root(zArg, 2)
+                        If num3 = 1 Then plusConst = Plus & fract(1, 2) : minusConst = Minus & fract(1, 2) : baseTerm = root(baseTerm, 2)
                         'an entry of 3 becomes 1/3 and the term is shown as a cube root, then the entry is reset to 1
-                        If p_ = 3 Then nxens = fract(1, 3) : qn2k = " " & root(qn2k, 3) : p_ = 1
-                        If base_ = 3 Then nxbr = fract(1, 3) : pk = " " & root(pk, 3) : base_ = 1
-                        If num2 = 3 Then nxcr = fract(1, 3) : qn1k = " " & root(qn1k, 3) : num2 = 1
-                        If num3 = 3 Then nxb = Plus & fract(1, 3) : nxc = Minus & fract(1, 3) : baseTerm = " " & root(baseTerm, 3) : num3 = 1
+                        If p_ = 3 Then xCoeff = fract(1, 3) : xArg = " " & root(xArg, 3) : p_ = 1
+                        If base_ = 3 Then yCoeff = fract(1, 3) : yArg = " " & root(yArg, 3) : base_ = 1
+                        If num2 = 3 Then zCoeff = fract(1, 3) : zArg = " " & root(zArg, 3) : num2 = 1
+                        If num3 = 3 Then plusConst = Plus & fract(1, 3) : minusConst = Minus & fract(1, 3) : baseTerm = " " & root(baseTerm, 3) : num3 = 1
 
                         'change entries of 2 or 4 by dividing by 2
-                        If p_ = 2 Or p_ = 4 Then p_ /= 2 : nxens = p_
-                        If base_ = 2 Or base_ = 4 Then base_ /= 2 : nxbr = base_
-                        If num2 = 2 Or num2 = 4 Then num2 /= 2 : nxcr = num2
-                        If num3 = 2 Or num3 = 4 Then num3 /= 2 : nxb = Plus & num3 : nxc = Minus & num3
+                        If p_ = 2 Or p_ = 4 Then p_ /= 2 : xCoeff = p_
+                        If base_ = 2 Or base_ = 4 Then base_ /= 2 : yCoeff = base_
+                        If num2 = 2 Or num2 = 4 Then num2 /= 2 : zCoeff = num2
+                        If num3 = 2 Or num3 = 4 Then num3 /= 2 : plusConst = Plus & num3 : minusConst = Minus & num3
                         'change entries of 5 by changing to 3
-                        If p_ = 5 Then p_ = 3 : nxens = p_
-                        If base_ = 5 Then base_ = 3 : nxbr = base_
-                        If num2 = 5 Then num2 = 3 : nxcr = num2
-                        If num3 = 5 Then num3 = 3 : nxb = Plus & num3 : nxc = Minus & num3
+                        If p_ = 5 Then p_ = 3 : xCoeff = p_
+                        If base_ = 5 Then base_ = 3 : yCoeff = base_
+                        If num2 = 5 Then num2 = 3 : zCoeff = num2
+                        If num3 = 5 Then num3 = 3 : plusConst = Plus & num3 : minusConst = Minus & num3
                     End If
 
                     'for base 10, a constant term above 1 is written as a power of 10
@@ -252,21 +252,21 @@ Partial Module MathSet
 
                     ' Each layout puts the constant and the three variables in the numerator or
                     ' the denominator of the argument. Numerator terms get a plus coefficient and
-                    ' denominator terms a minus, which is why the constant uses nxb in some
-                    ' layouts and nxc in others.
+                    ' denominator terms a minus, which is why the constant uses plusConst in some
+                    ' layouts and minusConst in others.
                     Select Case rand(1, 8, "sel")
-                        Case 1 : nx = nxbe & "(" & ix(baseTerm, num3) & ix(qn2k, p_) & ix(pk, base_) & ix(qn1k, num2) & ")" : sol = T1(nxens, termX) & T2(nxbr, termY) & T2(nxcr, termZ) & nxb
-                        Case 2 : nx = nxbe & MATlbr2 & FractBig(ix(baseTerm, num3) & ix(qn2k, p_) & ix(pk, base_), ix(qn1k, num2)) & MATrbr2 : sol = T1(nxens, termX) & T2(nxbr, termY) & Minus & T1(nxcr, termZ) & nxb
-                        Case 3 : nx = nxbe & MATlbr2 & FractBig(ix(baseTerm, num3) & ix(qn2k, p_), ix(pk, base_) & ix(qn1k, num2)) & MATrbr2 : sol = T1(nxens, termX) & Minus & T1(nxbr, termY) & Minus & T1(nxcr, termZ) & nxb
-                        Case 4 : nx = nxbe & MATlbr2 & FractBig(ix(pk, base_) & ix(qn1k, num2), ix(baseTerm, num3) & ix(qn2k, p_)) & MATrbr2 : sol = Neg & T1(nxens, termX) & T2(nxbr, termY) & T2(nxcr, termZ) & nxc
+                        Case 1 : nx = logPrefix & "(" & ix(baseTerm, num3) & ix(xArg, p_) & ix(yArg, base_) & ix(zArg, num2) & ")" : sol = T1(xCoeff, termX) & T2(yCoeff, termY) & T2(zCoeff, termZ) & plusConst
+                        Case 2 : nx = logPrefix & MATlbr2 & FractBig(ix(baseTerm, num3) & ix(xArg, p_) & ix(yArg, base_), ix(zArg, num2)) & MATrbr2 : sol = T1(xCoeff, termX) & T2(yCoeff, termY) & Minus & T1(zCoeff, termZ) & plusConst
+                        Case 3 : nx = logPrefix & MATlbr2 & FractBig(ix(baseTerm, num3) & ix(xArg, p_), ix(yArg, base_) & ix(zArg, num2)) & MATrbr2 : sol = T1(xCoeff, termX) & Minus & T1(yCoeff, termY) & Minus & T1(zCoeff, termZ) & plusConst
+                        Case 4 : nx = logPrefix & MATlbr2 & FractBig(ix(yArg, base_) & ix(zArg, num2), ix(baseTerm, num3) & ix(xArg, p_)) & MATrbr2 : sol = Neg & T1(xCoeff, termX) & T2(yCoeff, termY) & T2(zCoeff, termZ) & minusConst
                         Case 5
                             ' Forms 1 and 3 have no constant term, so the numerator is written as
                             ' 1.
-                            If qnn = 1 Or qnn = 3 Then nx = nxbe & MATlbr2 & FractBig(1, (ix(qn2k, p_) & ix(pk, base_) & ix(qn1k, num2))) & MATrbr2 Else nx = nxbe & MATlbr2 & FractBig(ix(baseTerm, num3), (ix(qn2k, p_) & ix(pk, base_) & ix(qn1k, num2))) & MATrbr2
-                            sol = Neg & T1(nxens, termX) & Minus & T1(nxbr, termY) & Minus & T1(nxcr, termZ) & nxb
-                        Case 6 : nx = nxbe & MATlbr2 & FractBig(ix(qn2k, p_) & ix(qn1k, num2), ix(baseTerm, num3) & ix(pk, base_)) & MATrbr2 : sol = T1(nxens, termX) & Minus & T1(nxbr, termY) & T2(nxcr, termZ) & nxc
-                        Case 7 : nx = nxbe & MATlbr2 & FractBig(ix(pk, base_), ix(baseTerm, num3) & ix(qn2k, p_) & ix(qn1k, num2)) & MATrbr2 : sol = Neg & T1(nxens, termX) & T2(nxbr, termY) & Minus & T1(nxcr, termZ) & nxc
-                        Case 8 : nx = nxbe & MATlbr2 & FractBig(ix(qn1k, num2), ix(baseTerm, num3) & ix(qn2k, p_) & ix(pk, base_)) & MATrbr2 : sol = Neg & T1(nxens, termX) & Minus & T1(nxbr, termY) & T2(nxcr, termZ) & nxc
+                            If qnn = 1 Or qnn = 3 Then nx = logPrefix & MATlbr2 & FractBig(1, (ix(xArg, p_) & ix(yArg, base_) & ix(zArg, num2))) & MATrbr2 Else nx = logPrefix & MATlbr2 & FractBig(ix(baseTerm, num3), (ix(xArg, p_) & ix(yArg, base_) & ix(zArg, num2))) & MATrbr2
+                            sol = Neg & T1(xCoeff, termX) & Minus & T1(yCoeff, termY) & Minus & T1(zCoeff, termZ) & plusConst
+                        Case 6 : nx = logPrefix & MATlbr2 & FractBig(ix(xArg, p_) & ix(zArg, num2), ix(baseTerm, num3) & ix(yArg, base_)) & MATrbr2 : sol = T1(xCoeff, termX) & Minus & T1(yCoeff, termY) & T2(zCoeff, termZ) & minusConst
+                        Case 7 : nx = logPrefix & MATlbr2 & FractBig(ix(yArg, base_), ix(baseTerm, num3) & ix(xArg, p_) & ix(zArg, num2)) & MATrbr2 : sol = Neg & T1(xCoeff, termX) & T2(yCoeff, termY) & Minus & T1(zCoeff, termZ) & minusConst
+                        Case 8 : nx = logPrefix & MATlbr2 & FractBig(ix(zArg, num2), ix(baseTerm, num3) & ix(xArg, p_) & ix(yArg, base_)) & MATrbr2 : sol = Neg & T1(xCoeff, termX) & Minus & T1(yCoeff, termY) & T2(zCoeff, termZ) & minusConst
                     End Select
                 End If
                 ' Blocks 0 and 1 ask for a single logarithm, so the expanded sum becomes the
