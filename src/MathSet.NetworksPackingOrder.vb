@@ -1,11 +1,3 @@
-Imports MathsExtensions
-Imports NumericExtensions
-Imports DifferentiationExtensions
-Imports CoordGeometryExtensions
-Imports ComplexNumbersExtensions
-Imports MatrixExtensions
-Imports MATHSprint.MathSpace
-
 Partial Module MathSet
 
     Public Sub d1network()

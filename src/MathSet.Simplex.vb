@@ -1,9 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Math
-Imports VB = Microsoft.VisualBasic
-
 Partial Module MathSet
     '
     ' QUESTIONS
