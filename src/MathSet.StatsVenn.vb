@@ -121,7 +121,7 @@ Partial Module MathSet
             End If
             If wr.Between(21, 30) Then 'Venn Linked/harder 
                 q(qq, 0) = "Complete the Venn diagram using the information provided." : txt = ""
-                If wr = 21 Or wr = MaxParts Then
+                If wr = 21 Or wr = 26 Then
                     GD2("rancapletter", setA, setB) 'get outlying events given parts to use
                     FillVenn2any(A1, B1, C1, D1, 0)
                     cellA = CStr(A1) : cellAB = CStr(C1) : cellB = CStr(B1) : cellOut = CStr(D1)
@@ -139,7 +139,7 @@ Partial Module MathSet
                         Case 6
                             txt = String.Format("For events {0} QQ {1}, P({0}_<#prime>)_=_{2}, P({1}_<#prime>)_=_{3} QQ P({0}_or_{1})_=_{4}", setA, setB, 1 - (A1 + C1), 1 - (B1 + C1), A1 + B1 + C1)
                     End Select
-                    If wr = MaxParts Then txt = txt.Replace("and", "<#intersection>").Replace("_or", "_<#union>")
+                    If wr = 26 Then txt = txt.Replace("and", "<#intersection>").Replace("_or", "_<#union>")
                     txt = txt.Replace("QQ", "and").Replace("_", "<#nbsp>") : txt = FormatText(txt, 2, mpQA.Q)
                     q(qq, k) = txt & ".<cr>" & String.Format(Venn2_72, setA, setB, "", "", "", "")
                     an(qq, k) = String.Format(Venn2_72, setA, setB, cellA, cellAB, cellB, cellOut)
