@@ -248,7 +248,7 @@ Partial Module MathSet
                     If wr = 36 Then txt = txt.Replace("and", "<#intersection>").Replace("_or", "_<#union>")
                     txt = txt.Replace("QQ", "and").Replace("_", "<#nbsp>")
                     txt += String.Format(". There are {0} items in total.", total) : txt = FormatText(txt, 2, mpQA.Q)
-                    q(qq, k) = txt & String.Format(NL, total) & String.Format(Venn2_72, setA, setB, "", "", "", "")
+                    q(qq, k) = txt & NL & String.Format(Venn2_72, setA, setB, "", "", "", "")
                     an(qq, k) = String.Format(Venn2_72, setA, setB, cellA, cellAB, cellB, cellOut)
                 End If
                 If wr = 32 Or wr = 37 Then 'all in
@@ -301,7 +301,7 @@ Partial Module MathSet
                     If wr = 38 Then txt = txt.Replace("and", "<#intersection>").Replace("_or", "_<#union>")
                     txt = txt.Replace("QQ", "and").Replace("_", "<#nbsp>")
                     txt += String.Format(". There are {0} items in total.", total) : txt = FormatText(txt, 1, mpQA.Q)
-                    q(qq, k) = txt & String.Format(NL, total) & String.Format(Venn3_72, setA, setB, setC, "", "", "", "", "", "", "", "")
+                    q(qq, k) = txt & NL & String.Format(Venn3_72, setA, setB, setC, "", "", "", "", "", "", "", "")
                     an(qq, k) = String.Format(Venn3_72, setA, setB, setC, cellA, cellAB, cellB, cellABC, cellAC, cellBC, cellC, cellOut)
                 End If
 
