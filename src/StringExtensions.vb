@@ -1,8 +1,6 @@
-Namespace Global
 ''' <summary>
 ''' Markup helpers on strings: bold, shrunk and superscript text, and "n/d" fractions as
-''' evaluate writes them. Each may be called as an extension or as a plain function. It stands in
-''' the global namespace, where the files' Imports StringExtensions looks for it.
+''' evaluate writes them. Each may be called as an extension or as a plain function.
 ''' </summary>
 Public Module StringExtensions
     ''' <summary>Bold text.</summary>
@@ -27,9 +25,9 @@ Public Module StringExtensions
     ''' "n/d" (or "n") as an XFraction, e.g. "-3/4" → −3/4.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()>
-    Public Function ToFraction(ByVal s As String) As MATHSprint.XFraction
+    Public Function ToFraction(ByVal s As String) As XFraction
         Dim parts() As String = s.Split("/"c)
-        Return New MATHSprint.XFraction(CLng(Val(parts(0))), If(parts.Length > 1, CLng(Val(parts(1))), 1))
+        Return New XFraction(CLng(Val(parts(0))), If(parts.Length > 1, CLng(Val(parts(1))), 1))
     End Function
 
     ''' <summary>
@@ -40,4 +38,3 @@ Public Module StringExtensions
         Return ToFraction(s).ToString(False)
     End Function
 End Module
-End Namespace
