@@ -309,13 +309,13 @@ Partial Module MathSet
                 q(qq, 0) = "Work out the value of the function:"
                 ft = DoFunction(Choose(rand(1, 8, "fneval"), 11, 12, 13, 14, 15, 21, 22, 25), GD1("+-0ran1-10"))
                 s = "f(" & f(ft.DomainN) & ")"
-                q(qq, n) = "f(<x>) = " & ft.bj & ". Find " & s & AnsSpace(mpAnswerOptions.mp2lineMedium, False)
+                q(qq, n) = "f(<x>) = " & ft.Formula & ". Find " & s & AnsSpace(mpAnswerOptions.mp2lineMedium, False)
                 an(qq, n) = s & " = " & New XFraction(ft.RangeN, ft.RangeD).ToString(False)
             End If
             If wr = 12 Then
                 q(qq, 0) = "Find the inverse function:"
                 ft = DoFunction(Choose(rand(1, 8, "fninverse"), 1, 2, 11, 12, 25, 26, 32, 33), 1)
-                q(qq, n) = "f(<x>) = " & ft.bj & AnsSpace(mpAnswerOptions.mp4lineMedium, False)
+                q(qq, n) = "f(<x>) = " & ft.Formula & AnsSpace(mpAnswerOptions.mp4lineMedium, False)
                 an(qq, n) = "f<^><#minus>1<\^>(<x>) = " & ft.Inverse
             End If
             If wr = 13 Then
@@ -334,7 +334,7 @@ Partial Module MathSet
             If wr = 21 Then
                 q(qq, 0) = "Find the range of each function:"
                 ft = DoFunction(Choose(rand(1, 8, "fnrange"), 3, 13, 14, 15, 21, 22, 32, 33), 1)
-                q(qq, n) = "f(<x>) = " & ft.bj & ", <x> " & ft.Domain & AnsSpace(mpAnswerOptions.mp2lineMedium, False)
+                q(qq, n) = "f(<x>) = " & ft.Formula & ", <x> " & ft.Domain & AnsSpace(mpAnswerOptions.mp2lineMedium, False)
                 an(qq, n) = "f(<x>) " & ft.Range
             End If
         Next n

@@ -37,7 +37,7 @@ Partial Module MathSet
                     If e > 4 Then e = -26 - e Else e += 30
                 End If
                 ft = DoFunction(e, 0, neg)
-                q(qq, i) = "<y> = " & ft.bj
+                q(qq, i) = "<y> = " & ft.Formula
                 ' The question reads y = f(x), so the inverse's variable is renamed to y to give x
                 ' in terms of y.
                 an(qq, i) = "<x> = " & ft.Inverse.Replace("<x>", "<y>")

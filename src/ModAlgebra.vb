@@ -290,7 +290,7 @@ Module ModAlgebra
         'D(f) = R(g)  
         DoFunction.Domain = ""
         DoFunction.Range = ""
-        DoFunction.bj = ""
+        DoFunction.Formula = ""
         DoFunction.Inverse = ""
         ' The sample point starts as the integer x over 1. Some types replace it so that it lies
         ' inside their restricted domain.
@@ -319,7 +319,7 @@ Module ModAlgebra
         If FNtype = 1 Then
             'mx
             'one flow 
-            DoFunction.bj = T1(a, "<x>")
+            DoFunction.Formula = T1(a, "<x>")
             'y=mx
             RangeF = New XFraction(a * x, 1)
             DoFunction.Domain = "<#element> R"
@@ -333,7 +333,7 @@ Module ModAlgebra
 
         ElseIf FNtype = 2 Then
             '<x> + c
-            DoFunction.bj = "<x>" & T2(a)
+            DoFunction.Formula = "<x>" & T2(a)
             RangeF = New XFraction(x + a, 1)
             DoFunction.Domain = "<#element> R"
             DoFunction.Inverse = "<x>" & T2(-a)
@@ -344,7 +344,7 @@ Module ModAlgebra
 
         ElseIf FNtype = 3 Then
             '<x><2>
-            DoFunction.bj = "<x><2>"
+            DoFunction.Formula = "<x><2>"
             RangeF = New XFraction(x * x, 1)
             DoFunction.Domain = "<#greaterequal> 0"
             DoFunction.Inverse = root("<x>", 2)
@@ -358,7 +358,7 @@ Module ModAlgebra
 
         ElseIf FNtype = 4 Then
             '<x><3>
-            DoFunction.bj = "<x><3>"
+            DoFunction.Formula = "<x><3>"
             RangeF = New XFraction(x * x * x, 1)
             DoFunction.Domain = "<#element> R"
             DoFunction.Inverse = root("<x>", 3)
@@ -369,7 +369,7 @@ Module ModAlgebra
 
         ElseIf FNtype = 11 Then
             'mx+c
-            DoFunction.bj = T1(a, "<x>") & T2(b)
+            DoFunction.Formula = T1(a, "<x>") & T2(b)
             RangeF = New XFraction(a * x + b, 1)
             DoFunction.Domain = "<#element> R"
             ' The inverse of ax + b is (x - b)/a, with the numerator multiplied by sign(a) so the
@@ -386,7 +386,7 @@ Module ModAlgebra
         ElseIf FNtype = 12 Then
             'm(x+c)
             'multiply after add
-            DoFunction.bj = T1(a, "(<x>" & T2(b) & ")")
+            DoFunction.Formula = T1(a, "(<x>" & T2(b) & ")")
             RangeF = New XFraction(a * (x + b), 1)
             DoFunction.Domain = "<#element> R"
             DoFunction.Inverse = FractBig(T1(Math.Sign(a), "<x>"), Math.Abs(a)) & T2(-b)
@@ -401,7 +401,7 @@ Module ModAlgebra
 
         ElseIf FNtype = 13 Then
             '(x+c)<2>
-            DoFunction.bj = "(<x>" & T2(b) & ")<2>"
+            DoFunction.Formula = "(<x>" & T2(b) & ")<2>"
             RangeF = New XFraction((x + b) * (x + b), 1)
             DoFunction.Domain = "<#greaterequal> " & T1(-b)
             DoFunction.Inverse = root("<x>", 2) & T2(-b)
@@ -417,7 +417,7 @@ Module ModAlgebra
 
         ElseIf FNtype = 14 Then
             '<x><2> + c
-            DoFunction.bj = "<x><2>" & T2(b)
+            DoFunction.Formula = "<x><2>" & T2(b)
             RangeF = New XFraction(x * x + b, 1)
             DoFunction.Domain = "<#greaterequal> 0"
             DoFunction.Inverse = root("<x>" & T2(-b), 2)
@@ -431,7 +431,7 @@ Module ModAlgebra
 
         ElseIf FNtype = 15 Then
             'm<x><2>
-            DoFunction.bj = T1(a, "<x><2>")
+            DoFunction.Formula = T1(a, "<x><2>")
             RangeF = New XFraction(a * x * x, 1)
             DoFunction.Domain = "<#greaterequal> 0"
             DoFunction.Inverse = DoBigRoot(FractBig(T1(Math.Sign(a), "<x>"), T1(Math.Abs(a))))
@@ -451,7 +451,7 @@ Module ModAlgebra
             '(mx)<2>
             '<2> is static
 
-            DoFunction.bj = "(" & T1(a, "<x>") & ")<2>"
+            DoFunction.Formula = "(" & T1(a, "<x>") & ")<2>"
             ' e.g. a = 3, x = 2 gives (3·2)² = 36.
             RangeF = New XFraction(a * a * x * x, 1)
             DoFunction.Domain = "<#greaterequal> 0"
@@ -470,7 +470,7 @@ Module ModAlgebra
 
         ElseIf FNtype = 21 Then
             'm<x><2> + c
-            DoFunction.bj = T1(a, "<x>", 2) & T2(b)
+            DoFunction.Formula = T1(a, "<x>", 2) & T2(b)
             RangeF = New XFraction(a * x * x + b, 1)
             DoFunction.Domain = "<#greaterequal> 0"
             DoFunction.Inverse = DoBigRoot(FractBig(T1(Math.Sign(a), "<x>") & T2(-Math.Sign(a) * b), Math.Abs(a)))
@@ -491,7 +491,7 @@ Module ModAlgebra
         ElseIf FNtype = 22 Then
             'm(x+c)<2>
             'find inv of (mx) first then add c
-            DoFunction.bj = T1(a, "(<x>" & T2(b) & ")", 2)
+            DoFunction.Formula = T1(a, "(<x>" & T2(b) & ")", 2)
             RangeF = New XFraction(a * (x + b) * (x + b), 1)
             DoFunction.Domain = "<#greaterequal> " & T1(-b)
             DoFunction.Inverse = DoBigRoot(FractBig(T1(Math.Sign(a), "<x>"), T1(Math.Abs(a)))) & T2(-b)
@@ -510,7 +510,7 @@ Module ModAlgebra
         ElseIf FNtype = 23 Then
             '((x+c)/m)<2> for m positive
             a = Math.Abs(a)
-            DoFunction.bj = "<AR(><#(top><A\><#(bot><A)>" & _
+            DoFunction.Formula = "<AR(><#(top><A\><#(bot><A)>" & _
            FractBig("<x>" & T2(b), a) & _
            "<AL(><#)top><A\><#)bot><A)>" & _
            "<AC(><2><A\> <A)>"
@@ -537,7 +537,7 @@ Module ModAlgebra
         ElseIf FNtype = 24 Then
             '(<x><2> + c)/m
 
-            DoFunction.bj = FractBig(T1(Math.Sign(a), "<x>", 2) & T2(Math.Sign(a) * b), T1(Math.Abs(a)))
+            DoFunction.Formula = FractBig(T1(Math.Sign(a), "<x>", 2) & T2(Math.Sign(a) * b), T1(Math.Abs(a)))
             ' e.g. a = 3, b = 2, x = 2 gives (4 + 2)/3, which reduces to 2/1. The range bound is
             ' b/a, reduced the same way.
             RangeF = New XFraction(x * x + b, a)
@@ -560,7 +560,7 @@ Module ModAlgebra
         ElseIf FNtype = 25 Then
             '(mx+c)/e
             'D(f)=R(f)=R
-            DoFunction.bj = FractBig(T1(a, "<x>") & T2(b), T1(f2))
+            DoFunction.Formula = FractBig(T1(a, "<x>") & T2(b), T1(f2))
             ' e.g. a = 2, b = 3, f2 = 5, x = 4 gives 11/5.
             RangeF = New XFraction(a * x + b, f2)
             RangeF.Simplify()
@@ -581,7 +581,7 @@ Module ModAlgebra
         ElseIf FNtype = 26 Then
             'e(x/m+c)
             'D(f)=R(f)=R
-            DoFunction.bj = T1(f2, "<AR(><#(top><A\><#(bot><A)>" & _
+            DoFunction.Formula = T1(f2, "<AR(><#(top><A\><#(bot><A)>" & _
            FractBig(T1(Math.Sign(a), "<x>"), T1(Math.Abs(a))) & _
            T2(b) & _
             "<AL(><#)top><A\><#)bot><A)>")
@@ -617,7 +617,7 @@ Module ModAlgebra
                 ' a = 4, b = -2 becomes b = -3, and the denominator becomes -2.
                 b = b + Math.Sign(b)
             End If
-            DoFunction.bj = FractBig(1, T1(a) & T2(b, "<x>"))
+            DoFunction.Formula = FractBig(1, T1(a) & T2(b, "<x>"))
             RangeF = New XFraction(1, a + x * b)
             RangeF.Simplify()
             ' The one excluded domain value is the root of a + bx, which is -a/b reduced.
@@ -632,7 +632,7 @@ Module ModAlgebra
                 ' Same shift as above, so x + b is not zero, e.g. x = -3, b = 3 becomes b = 4.
                 b = b + Math.Sign(b)
             End If
-            DoFunction.bj = FractBig(T1(a), "<x>" & T2(b))
+            DoFunction.Formula = FractBig(T1(a), "<x>" & T2(b))
             RangeF = New XFraction(a, x + b)
             RangeF.Simplify()
             DoFunction.Domain = "<#notequal> " & T1(-b)
@@ -651,7 +651,7 @@ Module ModAlgebra
             If a = b Then
                 a = -a
             End If
-            DoFunction.bj = FractBig("<x>" & T2(a), "<x>" & T2(b))
+            DoFunction.Formula = FractBig("<x>" & T2(a), "<x>" & T2(b))
             RangeF = New XFraction(x + a, x + b)
             RangeF.Simplify()
 
@@ -673,7 +673,7 @@ Module ModAlgebra
             If b * f2 = a * e Then
                 a = -a
             End If
-            DoFunction.bj = FractBig(T1(f2, "<x>") & T2(a), T1(e, "<x>") & T2(b))
+            DoFunction.Formula = FractBig(T1(f2, "<x>") & T2(a), T1(e, "<x>") & T2(b))
             RangeF = New XFraction(f2 * x + a, e * x + b)
             RangeF.Simplify()
 
@@ -696,7 +696,7 @@ Module ModAlgebra
             Swap(DoFunction.RangeN, DoFunction.DomainN)
             Swap(DoFunction.RangeD, DoFunction.DomainD)
             Swap(DoFunction.Domain, DoFunction.Range)
-            Swap(DoFunction.bj, DoFunction.Inverse)
+            Swap(DoFunction.Formula, DoFunction.Inverse)
         End If
 
     End Function
@@ -716,7 +716,7 @@ Module ModAlgebra
 
     Structure Func
         'function f(x)
-        Dim bj As String
+        Dim Formula As String
         Dim Inverse As String
         Dim Domain As String
         Dim Range As String
