@@ -1,10 +1,10 @@
 Partial Module MathSet
 
     Public Sub numindices()
-        Dim qwe, d, n, p, ans As Integer
+        Dim sect, d, n, p, ans As Integer
         Dim fr() As String
-        For qwe = 1 To qsect
-            GetQ(qwe)
+        For sect = 1 To qsect
+            GetQ(sect)
 
             'evaluate by inspection - +ve/-ve indices
             If wr >= 1 And wr <= 19 Then
@@ -14,30 +14,30 @@ Partial Module MathSet
                 ' are, while other branches overwrite them.
                 GD2("nicepowers", n, p)
                 If wr = 1 Then
-                    q(qq, qwe) = n & ix(p) : an(qq, qwe) = n ^ p
+                    q(qq, sect) = n & ix(p) : an(qq, sect) = n ^ p
                 End If
 
                 If wr = 2 Then  ' n^0
-                    n = rand(1, 10, "") : q(qq, qwe) = n & ix(0) : an(qq, qwe) = "1"
+                    n = rand(1, 10, "") : q(qq, sect) = n & ix(0) : an(qq, sect) = "1"
                 End If
 
                 If wr = 3 Then
                     GD2("nicepowersinc1", n, p)
-                    q(qq, qwe) = n & ix(-p)
+                    q(qq, sect) = n & ix(-p)
                     ' Here n may be 1. Since 1 raised to any power is 1, the answer is given as a
                     ' whole number, not a fraction.
-                    an(qq, qwe) = If(n <> 1, fract(1, n ^ p), 1)
+                    an(qq, sect) = If(n <> 1, fract(1, n ^ p), 1)
                 End If
 
                 If wr = 4 Then
                     ' For example, n = 2 and p = 3 shows 8 to the power 1/3, with answer 2.
-                    q(qq, qwe) = n ^ p & "<^>1/" & p & "<\^>"
-                    an(qq, qwe) = n
+                    q(qq, sect) = n ^ p & "<^>1/" & p & "<\^>"
+                    an(qq, sect) = n
                 End If
 
                 If wr = 5 Then
-                    q(qq, qwe) = n ^ p & "<^><#minus>1/" & p & "<\^>"
-                    an(qq, qwe) = fract(1, n)
+                    q(qq, sect) = n ^ p & "<^><#minus>1/" & p & "<\^>"
+                    an(qq, sect) = fract(1, n)
                 End If
 
                 If wr = 6 Or wr = 7 Then
@@ -47,15 +47,15 @@ Partial Module MathSet
                 End If
 
                 If wr = 6 Then
-                    q(qq, qwe) = n & "<^>" & p & "/" & d & "<\^>"
-                    an(qq, qwe) = ans
+                    q(qq, sect) = n & "<^>" & p & "/" & d & "<\^>"
+                    an(qq, sect) = ans
                 End If
 
                 If wr = 7 Then
                     ' The negative numerator makes the answer the reciprocal of the positive-index
                     ' value.
-                    q(qq, qwe) = n & "<^>" & f(-p) & "/" & d & "<\^>"
-                    an(qq, qwe) = fract(1, ans)
+                    q(qq, sect) = n & "<^>" & f(-p) & "/" & d & "<\^>"
+                    an(qq, sect) = fract(1, ans)
                 End If
 
                 ' (a/b)^n
@@ -70,30 +70,30 @@ Partial Module MathSet
                 End If
 
                 If wr = 8 Then
-                    q(qq, qwe) = "(" & fract(n, p) & ")" & ix(d)
-                    an(qq, qwe) = fract(n ^ d, p ^ d)
+                    q(qq, sect) = "(" & fract(n, p) & ")" & ix(d)
+                    an(qq, sect) = fract(n ^ d, p ^ d)
                 End If
 
                 If wr = 9 Then
-                    q(qq, qwe) = "(" & fract(n, p) & ")" & ix(-d)
+                    q(qq, sect) = "(" & fract(n, p) & ")" & ix(-d)
                     ' The negative index inverts the fraction. For example, n = 2, p = 3, d = 2
                     ' gives (2/3) to the power -2 = 9/4.
-                    an(qq, qwe) = fract(p ^ d, n ^ d)
+                    an(qq, sect) = fract(p ^ d, n ^ d)
                 End If
 
                 If wr = 10 Then
-                    q(qq, qwe) = "(" & fract(n ^ d, p ^ d) & ")<^>1/" & d & "<\^>"
-                    an(qq, qwe) = fract(n, p)
+                    q(qq, sect) = "(" & fract(n ^ d, p ^ d) & ")<^>1/" & d & "<\^>"
+                    an(qq, sect) = fract(n, p)
                 End If
 
                 If wr = 11 Then
-                    q(qq, qwe) = "(" & fract(n ^ d, p ^ d) & ")<^><#minus>1/" & d & "<\^>"
-                    an(qq, qwe) = fract(p, n)
+                    q(qq, sect) = "(" & fract(n ^ d, p ^ d) & ")<^><#minus>1/" & d & "<\^>"
+                    an(qq, sect) = fract(p, n)
                 End If
 
                 If wr = 19 Then
-                    q(qq, qwe) = root(n ^ p, p)
-                    an(qq, qwe) = n
+                    q(qq, sect) = root(n ^ p, p)
+                    an(qq, sect) = n
                 End If
 
             End If
@@ -105,36 +105,36 @@ Partial Module MathSet
                 ' Adding 1 keeps the base above the smallest value that ran1-9 yields.
                 d = GD1("ran1-9") + 1
                 If wr = 21 Then
-                    q(qq, qwe) = d & ix(n) & " <#times> " & d & ix(p)
-                    an(qq, qwe) = d & ix(n + p)
+                    q(qq, sect) = d & ix(n) & " <#times> " & d & ix(p)
+                    an(qq, sect) = d & ix(n + p)
                 End If
 
                 If wr = 22 Then
                     ' The dividend's index is n + p, so dividing by d to the power p leaves
                     ' exactly d to the power n.
-                    q(qq, qwe) = d & ix(n + p) & Divide & d & ix(p)
-                    an(qq, qwe) = d & ix(n)
+                    q(qq, sect) = d & ix(n + p) & Divide & d & ix(p)
+                    an(qq, sect) = d & ix(n)
                 End If
 
                 If wr = 23 Then
-                    q(qq, qwe) = "(" & d & ix(n) & ")<" & p & ">"
-                    an(qq, qwe) = d & ix(n * p)
+                    q(qq, sect) = "(" & d & ix(n) & ")<" & p & ">"
+                    an(qq, sect) = d & ix(n * p)
                 End If
             End If
 
             ' The answer space is appended to every part, whichever wr branch ran.
-            q(qq, qwe) = q(qq, qwe) & AnsSpace(mpAnswerOptions.mpMediumAnswer, True)
+            q(qq, sect) = q(qq, sect) & AnsSpace(mpAnswerOptions.mpMediumAnswer, True)
         Next
     End Sub
 
     Public Sub venn()
-        Dim qwe, qset, disp As Integer
+        Dim sect, qset, disp As Integer
         Dim Txq, a As String
         Dim TxDisplay As String = ""
         Dim shade, TxAns As String
 
         ' GetQ runs once here and not per part, so every part of a Venn question uses the same wr.
-        GetQ(qwe)
+        GetQ(sect)
         If wr = 1 Or wr = 2 Then
             If wr = 1 Then
                 q(qq, 0) = TxShadeVennRegions
@@ -143,7 +143,7 @@ Partial Module MathSet
                 q(qq, 0) = TxIdentifyVennRegions
             End If
 
-            For qwe = 1 To qsect
+            For sect = 1 To qsect
 
                 If wr = 1 Then
                     qset = GD1("ran1-12")
@@ -226,16 +226,16 @@ Partial Module MathSet
                 TxAns = "<gg:0,0,4,2,-1>W`0.02`" & shade & "`C`1.55`1`0.9`S`C`2.45`1`0.9`S`T`0.5`0.4`A`T`3.5`0.4`B`M`0`0`L`4`0`L`4`2`L`0`2`L`0`0`S<\gg>"
 
                 If wr = 1 Then
-                    q(qq, qwe) = TxDisplay & NL & Txq
-                    an(qq, qwe) = TxDisplay & NL & TxAns
+                    q(qq, sect) = TxDisplay & NL & Txq
+                    an(qq, sect) = TxDisplay & NL & TxAns
                 End If
 
                 If wr = 2 Then
-                    q(qq, qwe) = TxAns
+                    q(qq, sect) = TxAns
                     ' The diagram alone cannot tell which equivalent form the pupil will write, so
                     ' the answer also gives the alternative form held in a.
-                    an(qq, qwe) = TxDisplay & a & NL & TxAns
-                    q(qq, qwe) = q(qq, qwe) & AnsSpace(mpAnswerOptions.mp2lineMedium, True)
+                    an(qq, sect) = TxDisplay & a & NL & TxAns
+                    q(qq, sect) = q(qq, sect) & AnsSpace(mpAnswerOptions.mp2lineMedium, True)
                 End If
 
             Next
@@ -244,7 +244,7 @@ Partial Module MathSet
     End Sub
 
     Public Sub sets()
-        Dim qwe, r, k, s, j, qset As Integer
+        Dim sect, r, k, s, j, qset As Integer
         Dim cntNone, cntA, cntB, cntAB As Integer
         Dim xx As String
         Dim TxU, loA, loB, neither, onlyA, onlyB, AandB, AorNotB, inA, inB, AorB, notA, notB, notAB, notAorB As String
@@ -332,51 +332,51 @@ Partial Module MathSet
         ' The sets are built once before the loop, so all parts ask about the same A, B and
         ' universal set.
         q(qq, 0) = "If " & loA & Eq & inA & ", " & loB & Eq & inB & " and <#universalset> = " & TxU & ", find:"
-        For qwe = 1 To qsect
+        For sect = 1 To qsect
             ' GetQ runs for each part, so one question can mix listing parts and counting parts.
-            GetQ(qwe)
+            GetQ(sect)
             If wr = 1 Then             'write down
                 qset = GD1("ran1-12")
 
                 Select Case qset
                     Case 1
-                        q(qq, qwe) = (loA & " <#prime>")
-                        an(qq, qwe) = notA
+                        q(qq, sect) = (loA & " <#prime>")
+                        an(qq, sect) = notA
                     Case 2
-                        q(qq, qwe) = ("" & loB & " <#prime>")
-                        an(qq, qwe) = notB
+                        q(qq, sect) = ("" & loB & " <#prime>")
+                        an(qq, sect) = notB
                     Case 3
-                        q(qq, qwe) = "(" & loA & " <#intersection> " & loB & ") <#prime>"
-                        an(qq, qwe) = notAB
+                        q(qq, sect) = "(" & loA & " <#intersection> " & loB & ") <#prime>"
+                        an(qq, sect) = notAB
                     Case 4
-                        q(qq, qwe) = "(" & loA & " <#union> " & loB & ") <#prime>"
-                        an(qq, qwe) = neither
+                        q(qq, sect) = "(" & loA & " <#union> " & loB & ") <#prime>"
+                        an(qq, sect) = neither
                     Case 5
-                        q(qq, qwe) = loA & " <#intersection> " & loB
-                        an(qq, qwe) = AandB
+                        q(qq, sect) = loA & " <#intersection> " & loB
+                        an(qq, sect) = AandB
                     Case 6
-                        q(qq, qwe) = loA & " <#union> " & loB
-                        an(qq, qwe) = AorB
+                        q(qq, sect) = loA & " <#union> " & loB
+                        an(qq, sect) = AorB
                     Case 7
-                        q(qq, qwe) = loA & " <#intersection> " & loB & " <#prime>"
-                        an(qq, qwe) = onlyA
+                        q(qq, sect) = loA & " <#intersection> " & loB & " <#prime>"
+                        an(qq, sect) = onlyA
                     Case 8
-                        q(qq, qwe) = loA & " <#prime> <#intersection> " & loB
-                        an(qq, qwe) = onlyB
+                        q(qq, sect) = loA & " <#prime> <#intersection> " & loB
+                        an(qq, sect) = onlyB
                     Case 9
-                        q(qq, qwe) = loA & " <#union> " & loB & " <#prime>"
-                        an(qq, qwe) = AorNotB
+                        q(qq, sect) = loA & " <#union> " & loB & " <#prime>"
+                        an(qq, sect) = AorNotB
                     Case 10
-                        q(qq, qwe) = loA & " <#prime> <#union> " & loB
-                        an(qq, qwe) = notAorB
+                        q(qq, sect) = loA & " <#prime> <#union> " & loB
+                        an(qq, sect) = notAorB
                     Case 11
-                        q(qq, qwe) = loA & " <#prime> <#intersection> " & loB & " <#prime>"
+                        q(qq, sect) = loA & " <#prime> <#intersection> " & loB & " <#prime>"
                         ' By De Morgan, A <#prime> <#intersection> B <#prime> is the same set as
                         ' case 4, and case 12 matches case 3.
-                        an(qq, qwe) = neither
+                        an(qq, sect) = neither
                     Case 12
-                        q(qq, qwe) = loA & " <#prime> <#union> " & loB & " <#prime>"
-                        an(qq, qwe) = notAB
+                        q(qq, sect) = loA & " <#prime> <#union> " & loB & " <#prime>"
+                        an(qq, sect) = notAB
                 End Select
             End If
 
@@ -385,48 +385,48 @@ Partial Module MathSet
 
                 Select Case qset
                     Case 1
-                        q(qq, qwe) = (loA & " <#prime>")
+                        q(qq, sect) = (loA & " <#prime>")
                         ' A <#prime> holds the elements in neither set plus those in B only.
-                        an(qq, qwe) = cntNone + cntB
+                        an(qq, sect) = cntNone + cntB
                     Case 2
-                        q(qq, qwe) = ("" & loB & " <#prime>")
-                        an(qq, qwe) = cntNone + cntA
+                        q(qq, sect) = ("" & loB & " <#prime>")
+                        an(qq, sect) = cntNone + cntA
                     Case 3
-                        q(qq, qwe) = "(" & loA & " <#intersection> " & loB & ") <#prime>"
-                        an(qq, qwe) = (cntNone + cntA + cntB)
+                        q(qq, sect) = "(" & loA & " <#intersection> " & loB & ") <#prime>"
+                        an(qq, sect) = (cntNone + cntA + cntB)
                     Case 4
-                        q(qq, qwe) = "(" & loA & " <#union> " & loB & ") <#prime>"
-                        an(qq, qwe) = cntNone
+                        q(qq, sect) = "(" & loA & " <#union> " & loB & ") <#prime>"
+                        an(qq, sect) = cntNone
                     Case 5
-                        q(qq, qwe) = loA & " <#intersection> " & loB
-                        an(qq, qwe) = cntAB
+                        q(qq, sect) = loA & " <#intersection> " & loB
+                        an(qq, sect) = cntAB
                     Case 6
-                        q(qq, qwe) = loA & " <#union> " & loB
-                        an(qq, qwe) = (cntA + cntB + cntAB)
+                        q(qq, sect) = loA & " <#union> " & loB
+                        an(qq, sect) = (cntA + cntB + cntAB)
                     Case 7
-                        q(qq, qwe) = loA & " <#intersection> " & loB & " <#prime>"
-                        an(qq, qwe) = (cntA)
+                        q(qq, sect) = loA & " <#intersection> " & loB & " <#prime>"
+                        an(qq, sect) = (cntA)
                     Case 8
-                        q(qq, qwe) = loA & " <#prime> <#intersection> " & loB
-                        an(qq, qwe) = cntB
+                        q(qq, sect) = loA & " <#prime> <#intersection> " & loB
+                        an(qq, sect) = cntB
                     Case 9
-                        q(qq, qwe) = loA & " <#union> " & loB & " <#prime>"
-                        an(qq, qwe) = (cntNone + cntA + cntAB)
+                        q(qq, sect) = loA & " <#union> " & loB & " <#prime>"
+                        an(qq, sect) = (cntNone + cntA + cntAB)
                     Case 10
-                        q(qq, qwe) = loA & " <#prime> <#union> " & loB
-                        an(qq, qwe) = cntNone + cntB + cntAB
+                        q(qq, sect) = loA & " <#prime> <#union> " & loB
+                        an(qq, sect) = cntNone + cntB + cntAB
                     Case 11
-                        q(qq, qwe) = loA & " <#prime> <#intersection> " & loB & " <#prime>"
-                        an(qq, qwe) = cntNone
+                        q(qq, sect) = loA & " <#prime> <#intersection> " & loB & " <#prime>"
+                        an(qq, sect) = cntNone
                     Case 12
-                        q(qq, qwe) = loA & " <#prime> <#union> " & loB & " <#prime>"
-                        an(qq, qwe) = (cntNone + cntA + cntB)
+                        q(qq, sect) = loA & " <#prime> <#union> " & loB & " <#prime>"
+                        an(qq, sect) = (cntNone + cntA + cntB)
                 End Select
                 ' This wraps the set in n( ) so the part asks for the number of elements.
-                q(qq, qwe) = "<n>(" & q(qq, qwe) & ")"
+                q(qq, sect) = "<n>(" & q(qq, sect) & ")"
             End If
-            q(qq, qwe) = q(qq, qwe) & AnsSpace(mpAnswerOptions.mp2lineLong, True)
-        Next qwe
+            q(qq, sect) = q(qq, sect) & AnsSpace(mpAnswerOptions.mp2lineLong, True)
+        Next sect
 
     End Sub
 End Module
