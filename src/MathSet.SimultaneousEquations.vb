@@ -12,13 +12,13 @@ Partial Module MathSet
 
             ' Maps the row into a repeating 10 to 49 band every 40 rows, so later sheets reuse the
             ' same levels; for example, row 53 gives (43 Mod 40) + 10 = 13.
-            Dim w9 = (wr - 10) Mod 40 + 10
+            Dim level = (wr - 10) Mod 40 + 10
 
             Dim b As Integer, c As Integer
             Dim d As Integer, e As Integer
             Dim x As Decimal, y As Decimal
 
-            If w9.Between(11, 14) Then
+            If level.Between(11, 14) Then
                 GD2("simeqnpair", b, c)
                 ' Exactly one coefficient is shared, so the same pair drawn twice is drawn again.
                 Do
@@ -37,7 +37,7 @@ Partial Module MathSet
                 End If
 
                 Do
-                    If w9.Between(11, 12) Then
+                    If level.Between(11, 12) Then
                         GD2("pair1-10", x, y)
                     Else
                         GD2("+-0pair1-10", x, y)
@@ -45,7 +45,7 @@ Partial Module MathSet
                 Loop Until Math.Abs(b * x + c * y) <= 30 And Math.Abs(d * x + e * y) <= 30 And Not (x = 0 And y = 0)
             End If
 
-            If w9.Between(21, 24) Then
+            If level.Between(21, 24) Then
                 Do
                     GD2("simeqnpair", b, c)
                 Loop Until b <= 3 Or c <= 3
@@ -63,7 +63,7 @@ Partial Module MathSet
                 End If
 
                 Do
-                    If w9.Between(21, 22) Then
+                    If level.Between(21, 22) Then
                         GD2("pair1-10", x, y)
                     Else
                         GD2("+-0pair1-10", x, y)
@@ -74,7 +74,7 @@ Partial Module MathSet
 
             End If
 
-            If w9.Between(31, 34) Then
+            If level.Between(31, 34) Then
                 Do
                     GD2("simeqnpair", b, c)
                 Loop Until b <= 2 Or c <= 2
@@ -92,7 +92,7 @@ Partial Module MathSet
                 End If
 
                 Do
-                    If w9.Between(31, 32) Then
+                    If level.Between(31, 32) Then
                         GD2("pair1-10", x, y)
                     Else
                         GD2("+-0pair1-10", x, y)
@@ -102,7 +102,7 @@ Partial Module MathSet
 
             End If
 
-            If w9.Between(41, 44) Then
+            If level.Between(41, 44) Then
                 GD2("simeqnpair2", b, c)
                 Do
                     GD2("simeqnpair2", d, e)
@@ -118,7 +118,7 @@ Partial Module MathSet
 
 
                 Do
-                    If w9.Between(41, 42) Then
+                    If level.Between(41, 42) Then
                         GD2("pair1-10", x, y)
                     Else
                         GD2("+-0pair1-10", x, y)
