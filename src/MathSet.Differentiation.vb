@@ -4,12 +4,7 @@ Option Explicit On
 Imports System.Math
 
 Partial Module MathSet
-    '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-    'GENERIC PROPERTIES AND DECLARATIONS USED IN ALL MATH SETS
-    '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-    '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++   
 
-#Region "NewA3 Tests"
 #Region "Calculus - Differentiation"
     ''' <summary>
     ''' Fills row qq of q and an for sections 1 to qsect. GetQ sets wr for each section, and q(qq,
@@ -244,12 +239,6 @@ Partial Module MathSet
             End If
         Next s
     End Sub
-#End Region
-
-#Region "NewB Quadratics"
-
-#End Region
-
 #End Region
 
 End Module

@@ -1,8 +1,6 @@
 Imports System.Collections.ObjectModel
 
 Partial Module MathSet
-#Region "Variables"
-#End Region
 #Region "Expand"
     'SectionQ1. Expanding Brackets  
     Public Sub expand2()                'To retrieve and share a random selection of questions for set qsect from questions master list 

@@ -2,12 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Partial Module MathSet
-    '""""""""""""""""""
-    'MathSprint Globals
-    '""""""""""""""""""
-
-    'Parts Constants
-
 
     Sub stat1()
 

@@ -2,13 +2,6 @@ Imports System.Math
 
 Partial Module MathSet
 
-    ' Constants for maximum size of arrays
-
-#Region "Variable Declarations"
-
-
-#End Region
-
 #Region "Trigonometry"
 
     ''' <summary>
