@@ -993,7 +993,7 @@ Module compalgebra
         Dim i As Integer
         Dim started As Boolean
 
-        'get variable of both polys
+        'get the variable from the first poly
         var = obj1(1)
 
 
@@ -1044,7 +1044,7 @@ Module compalgebra
         Dim i As Integer
         Dim started As Boolean
 
-        'get variable of both polys
+        'get the variable from the first poly
         var = obj1(1)
 
 
@@ -1078,7 +1078,7 @@ Module compalgebra
         Dim i, j As Integer
         Dim k, l As Integer
         Dim started As Boolean
-        'get variable of both polys
+        'get the variable from the first poly
         var = obj1(1)
 
 
